@@ -1,0 +1,8 @@
+''' <summary>
+''' UNK is 0, so an unset field reads as UNK.
+''' </summary>
+Public Enum SENatureLinkEnum
+    UNK
+    BOM
+    LINK
+End Enum
