@@ -63,8 +63,10 @@ namespace RunLogged {
 
         private static void OutputStreamBuffer(string newOutput, StreamWriter fileStream) {
             if (!string.IsNullOrEmpty(newOutput)) {
-                Console.WriteLine(newOutput ?? "");
-                fileStream.WriteLine(newOutput);
+                lock (fileStream) {
+                    Console.WriteLine(newOutput ?? "");
+                    fileStream.WriteLine(newOutput);
+                }
             }
         }
     }
