@@ -120,7 +120,7 @@ Public Class JobControlActivStatus_cls
         Select Case Status
             Case JobControlActivStatusEnum.Activ
                 OnOff = "Activated"
-            Case JobControlActivStatusEnum.Deactiv
+            Case JobControlActivStatusEnum.Inactiv
                 OnOff = "Deactivated"
         End Select
 

@@ -163,8 +163,8 @@ Public Class JobControlRule_cls
         Return JobControl_ProcStateCol_GetProcStateColDisplayText_lc
     End Function
 
-    Public Property SelObjectsBy_ObjectClass_enum As Config.GenDoc.ObjectClass_enum
-        Set(JobControl_SelObjectsBy_ObjectClass_enum_value As Config.GenDoc.ObjectClass_enum)
+    Public Property SelObjectsBy_ObjectClass_enum As ObjectClass_enum
+        Set(JobControl_SelObjectsBy_ObjectClass_enum_value As ObjectClass_enum)
             SelObjectsBy_ObjectClass_enum_lp = JobControl_SelObjectsBy_ObjectClass_enum_value
         End Set
         Get
@@ -330,7 +330,7 @@ Public Class JobControlRule_cls
     Public SelObjectsBy_ObjectSpecSelRule_ProcStateVal As String
 
 
-    Private SelObjectsBy_ObjectClass_enum_lp As Config.GenDoc.ObjectClass_enum
+    Private SelObjectsBy_ObjectClass_enum_lp As ObjectClass_enum
 
     Public SelObjectsBy_ObjectIrType As String
     Public SelObjectsBy_UgMasterType As String

@@ -16,7 +16,7 @@ Namespace ClientCommunication
     ''' constructor keep it usable by XmlSerializer.
     ''' </summary>
     <Serializable()>
-    Public Class HostInfo_cls
+    Partial Public Class HostInfo_cls
 
 #Region "enum"
 

@@ -62,7 +62,7 @@ Namespace ObjectFiltering
             End Set
         End Property
 
-        <ToStringSettingsAttribute(Exclude:=True), DefaultValue(ObjectClass_enum.Undefined), ExcludeFromResetToDefaultValueAttribute>
+        <ToStringSettingsAttribute(Exclude:=True), DefaultValue(ObjectClass_enum.unknown), ExcludeFromResetToDefaultValueAttribute>
         Public Property ObjectClass As ObjectClass_enum
             Get
                 Return GetValue(Of ObjectClass_enum)("ObjectClass")
@@ -231,7 +231,7 @@ Namespace ObjectFiltering
         End Property
 
         '@ExportPartInfo/PromoteObjects
-        <DefaultValue(SelObjectsBy_MultiSObj_enum.AllItems_30)> <ToStringSettingsAttribute("MultiSite")>
+        <DefaultValue(SelObjectsBy_MultiSObj_enum.SR_Obj)> <ToStringSettingsAttribute("MultiSite")>
         Public Property Sites_MultiSiteSelection As SelObjectsBy_MultiSObj_enum
             Get
                 Return GetValue(Of SelObjectsBy_MultiSObj_enum)("Sites_MultiSiteSelection")
@@ -847,7 +847,7 @@ Namespace ObjectFiltering
             End Set
         End Property
 
-        <System.ComponentModel.DefaultValue(DISOperator.OR_1)>
+        <System.ComponentModel.DefaultValue(DISOperator.[Or])>
         <ToStringSettingsAttribute("", False, False)>
         Public Property DISOperator As DISOperator
             Get

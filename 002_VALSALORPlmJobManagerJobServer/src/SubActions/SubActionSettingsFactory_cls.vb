@@ -36,8 +36,8 @@ Public Class SubActionSettingsFactory_cls
     Public Shared Function SubActionParametersObjGet(actionName_p As String, subActionName_p As String) As Object
         Dim subActionParameters_lp = SubActionParametersGet(actionName_p, subActionName_p)
         If subActionParameters_lp Is Nothing Then Return Nothing
-        Dim claType As System.Type = CLArgTypesTypesStaticGet(Global.JobManager.Settings.SubActionSettings_cls.BinPublic_ClientServer_DP).Where(Function(obj) obj.Namespace.EndsWith(actionName_p)).First()
-        Dim GlobalType = CLAGlobalTypeStaticGet(Global.JobManager.Settings.SubActionSettings_cls.BinPublic_ClientServer_DP)
+        Dim claType As System.Type = CLArgTypesTypesStaticGet(SubActionSettings_cls.BinPublic_ClientServer_DP).Where(Function(obj) obj.Namespace.EndsWith(actionName_p)).First()
+        Dim GlobalType = CLAGlobalTypeStaticGet(SubActionSettings_cls.BinPublic_ClientServer_DP)
 
 
         'The Assembly Name
@@ -167,11 +167,11 @@ Public Class SubActionSettingsFactory_cls
     ''' Returns Nothing when the action name is null, no action type matches, or the type has no
     ''' SubActionParameterNamesGet.
     ''' </summary>
-    Public Shared Function SubActionParametersGet(actionName_p As String, subActionName_p As String) As IEnumerable(Of CLA.ClaParamInfo_cls)
+    Public Shared Function SubActionParametersGet(actionName_p As String, subActionName_p As String) As IEnumerable(Of ClaParamInfo_cls)
         If actionName_p Is Nothing Then
             Return Nothing
         End If
-        Dim claType As System.Type = CLArgTypesTypesStaticGet(Global.JobManager.Settings.SubActionSettings_cls.BinPublic_ClientServer_DP).Where(Function(obj) obj.Namespace.EndsWith(actionName_p)).FirstOrDefault()
+        Dim claType As System.Type = CLArgTypesTypesStaticGet(SubActionSettings_cls.BinPublic_ClientServer_DP).Where(Function(obj) obj.Namespace.EndsWith(actionName_p)).FirstOrDefault()
         If claType Is Nothing Then
             Return Nothing
         End If
@@ -182,7 +182,7 @@ Public Class SubActionSettingsFactory_cls
         Return SubActionParameterNamesGetMethodExecute(parameterNamesGetMethod, subActionName_p)
     End Function
 
-    Public Shared Function SubActionParameterNamesGetMethodExecute(methodInfo_obj_p As MethodInfo, subAction_p As String) As IEnumerable(Of CLA.ClaParamInfo_cls)
+    Public Shared Function SubActionParameterNamesGetMethodExecute(methodInfo_obj_p As MethodInfo, subAction_p As String) As IEnumerable(Of ClaParamInfo_cls)
         Dim enumTYpe = SubActionEnumTypeGet(methodInfo_obj_p)
         If enumTYpe Is Nothing Then Return Nothing
         Dim enumA = enumTYpe?.GetField(subAction_p)
@@ -190,17 +190,17 @@ Public Class SubActionSettingsFactory_cls
         ' The enum must have Integer as underlying type, or this cast throws. It sits outside the
         ' Try.
         Dim obj As Integer = DirectCast(enumA.GetValue(enumTYpe), Integer)
-        Dim retList As New List(Of CLA.ClaParamInfo_cls)
+        Dim retList As New List(Of ClaParamInfo_cls)
         Try
             ' Rows come from a type in the byte-loaded assembly, so they are copied property by
             ' property by name. A row lacking any ClaParamInfo_cls property makes the whole result
             ' Nothing.
             Dim list_obj = DirectCast(methodInfo_obj_p.Invoke(Nothing, {obj}), IEnumerable(Of Object))
             For Each list_row In list_obj
-                Dim myClaParamInfoo_cls = New CLA.ClaParamInfo_cls
-                Dim claParamInfoAttributeInfos = GetType(CLA.ClaParamInfo_cls).GetProperties()
+                Dim myClaParamInfoo_cls = New ClaParamInfo_cls
+                Dim claParamInfoAttributeInfos = GetType(ClaParamInfo_cls).GetProperties()
                 For Each claParamsPI In claParamInfoAttributeInfos
-                    GetType(CLA.ClaParamInfo_cls).GetProperty(claParamsPI.Name).SetValue(myClaParamInfoo_cls, list_row.GetType().GetProperty(claParamsPI.Name).GetValue(list_row))
+                    GetType(ClaParamInfo_cls).GetProperty(claParamsPI.Name).SetValue(myClaParamInfoo_cls, list_row.GetType().GetProperty(claParamsPI.Name).GetValue(list_row))
                 Next
                 retList.Add(myClaParamInfoo_cls)
             Next

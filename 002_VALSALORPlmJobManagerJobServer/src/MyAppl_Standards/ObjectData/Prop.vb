@@ -11,7 +11,7 @@ Namespace MyAppl_Standards.ObjectData
         ''' <summary>
         ''' Determine the Integration Type (for the transfer JobManager->Target System)
         ''' </summary>
-        Public Shared Function IsIntegrationType(ObjectCLiName_p As String) As Tools_JobServer.IntegrationType_enum
+        Public Shared Function IsIntegrationType(ObjectCLiName_p As String) As IntegrationType_enum
             ' typecheck
             If ObjectCLiName_p.StartsWith("@DB") Then
                 Return IntegrationType_enum.TC
