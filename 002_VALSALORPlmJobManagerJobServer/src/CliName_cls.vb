@@ -304,7 +304,7 @@ Public Class ObjectDataSet_cls
         Dim objectData_l As ObjectData_cls = Nothing
         If Not TryGetValue(uniqueIdentifier, objectData_l) Then
             ' AndAlso keeps CLINameIsIROnly from being read for any other class.
-            If uniqueIdentifier.ObjectClass = ObjectClass_enum.I AndAlso uniqueIdentifier.CLINameIsIROnly Then
+            If uniqueIdentifier.ObjectClass = ObjectClass_enum.I AndAlso uniqueIdentifier.CLIName IsNot Nothing AndAlso uniqueIdentifier.CLINameIsIROnly Then
                 Dim clinameForMasterSearch_l As String = uniqueIdentifier.CLINameForMasterSearch
                 ' Linear scan over all keys. With several matches, the dictionary's enumeration
                 ' order decides which record is returned. StartsWith here is case-sensitive,
