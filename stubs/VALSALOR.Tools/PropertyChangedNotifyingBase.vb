@@ -44,6 +44,51 @@ Namespace VALSALOR.Tools
             End If
         End Sub
 
+        ''' <summary>
+        ''' One "label:value" line per property marked with a ToStringSettingsAttribute (matched by
+        ''' name; it carries ShortName, ShowIfEmpty, ShowIfDefault and Exclude): excluded ones are
+        ''' left out, and so are empty values and values equal to the property's default unless the
+        ''' attribute asks to show them. The label is ShortName, or the property name when that is "".
+        ''' </summary>
+        Public Overrides Function ToString() As String
+            Dim lines As New List(Of String)
+            For Each prop In Me.GetType().GetProperties(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance)
+                If Not prop.CanRead OrElse prop.GetIndexParameters().Length > 0 Then Continue For
+                Dim attr = prop.GetCustomAttributes(True).FirstOrDefault(Function(a) a.GetType().Name = "ToStringSettingsAttribute")
+                If attr Is Nothing OrElse CBool(AttrMember(attr, "Exclude")) Then Continue For
+                Dim value = prop.GetValue(Me)
+                Dim text = If(value Is Nothing, "", value.ToString())
+                If text = "" AndAlso Not CBool(AttrMember(attr, "ShowIfEmpty")) Then Continue For
+                If Object.Equals(value, DefaultValueOf(prop)) AndAlso Not CBool(AttrMember(attr, "ShowIfDefault")) Then Continue For
+                Dim label = CStr(AttrMember(attr, "ShortName"))
+                lines.Add(If(String.IsNullOrEmpty(label), prop.Name, label) & ":" & text)
+            Next
+            Return String.Join(vbCrLf, lines)
+        End Function
+
+        Private Shared Function AttrMember(attr As Object, name As String) As Object
+            Return attr.GetType().GetProperty(name)?.GetValue(attr)
+        End Function
+
+        ''' <summary>
+        ''' The DefaultValueAttribute's value as the property's type, else the type's own default.
+        ''' </summary>
+        Private Shared Function DefaultValueOf(prop As Reflection.PropertyInfo) As Object
+            Dim target = If(Nullable.GetUnderlyingType(prop.PropertyType), prop.PropertyType)
+            Dim attr = TryCast(prop.GetCustomAttributes(GetType(DefaultValueAttribute), True).FirstOrDefault(), DefaultValueAttribute)
+            If attr Is Nothing Then
+                If Nullable.GetUnderlyingType(prop.PropertyType) Is Nothing AndAlso target.IsValueType Then Return Activator.CreateInstance(target)
+                Return Nothing
+            End If
+            If attr.Value Is Nothing OrElse target.IsInstanceOfType(attr.Value) Then Return attr.Value
+            Try
+                If target.IsEnum Then Return [Enum].ToObject(target, attr.Value)
+                Return Convert.ChangeType(attr.Value, target, Globalization.CultureInfo.InvariantCulture)
+            Catch ex As Exception
+                Return attr.Value
+            End Try
+        End Function
+
         Private Function DefaultValueGet(Of T)(key As String) As T
             Dim prop = TypeDescriptor.GetProperties(Me.GetType())(key)
             Dim attr = TryCast(prop?.Attributes(GetType(DefaultValueAttribute)), DefaultValueAttribute)

@@ -16,13 +16,13 @@ Namespace Common
         End Sub
 
         Public Sub New(ShortName_p As String)
-            Me.New(ShortName_p, True, True)
+            Me.New(ShortName_p, False, False)
         End Sub
 
         ''' <summary>
         ''' ObjectFilterConditions passes ("", False, False) and ("FromSite", False, False). Which
         ''' setting each flag holds is not shown there; here they are ShowIfEmpty and ShowIfDefault,
-        ''' both True in the shorter forms.
+        ''' both False in the shorter forms, so a summary lists only the values that are set.
         ''' </summary>
         Public Sub New(ShortName_p As String, ShowIfEmpty_p As Boolean, ShowIfDefault_p As Boolean)
             ShortName = ShortName_p
