@@ -349,7 +349,7 @@ Namespace ObjectFiltering
                         ' overwrites To. The swap assigns through the property setters, so it goes
                         ' through SetValue like any other change.
                         Dim rank1From = ObjectData_RevRuleRank1From.Value, rank2To = GetValue(Of Int32?)("ObjectData_RevRuleRank2To").Value
-                        ObjectData_RevRuleRank2To = rank1From
+                        Me.ObjectData_RevRuleRank2To = rank1From
                         ObjectData_RevRuleRank1From = rank2To
                     End If
                 End If
