@@ -215,6 +215,8 @@ Public Class NxBOM_Analyse
             proc.Start()
             ' Get the output into a string
             NxBOMString = proc.StandardOutput.ReadToEnd
+            ' Wait for the process to complete before your continue
+            proc.WaitForExit()
             Select Case proc.ExitCode
                 Case 0 'Everything went OK.
                 ' Exit code 4 counts as success; its output may be empty, and an empty BOM then
@@ -224,8 +226,6 @@ Public Class NxBOM_Analyse
                     RunResult_r.ErrMsg = $"ExitCode:{proc.ExitCode}." 'Runterladen der NXBOM Struktur
             End Select
             If RunResult_r.ResultIsEverythingOk Then NxBOM_fp_r.ContentSetByString(NxBOMString)
-            ' Wait for the process to complete before your continue
-            proc.WaitForExit()
 
             'check for system.logs
             If UGII_TMP_DIR_TEMP <> "" Then

@@ -46,7 +46,7 @@ Public Class NxNativeRenamePrt_cls
         For Each prtFLLL As String In arrFilesN
             filePrt_fp.ListOfString_AddString("create structure for:" & prtFLLL)
 
-            NxBOM_Analyse.RunShared(prtFLLL, "", "", True, True)
+            NxBOM_Analyse.RunShared(prtFLLL, "", "", False, True)
 
         Next
 
@@ -93,11 +93,11 @@ Public Class NxNativeRenamePrt_cls
                 ' Stdout is read to its end before waiting, so a full pipe cannot block the
                 ' tool.
                 Dim output As String = p.StandardOutput.ReadToEnd()
+                p.WaitForExit()
                 Dim exitCode As Int32 = p.ExitCode
                 If exitCode <> 0 Then
                     retrunRename.ErrMsg = String.Format("ExitCode:{0}.", p.ExitCode)
                 End If
-                p.WaitForExit()
                 ' The entry is added whatever the exit code. A path already present makes Add
                 ' throw, the catch records it, and the original is kept.
                 AllRenamedParts.Add(asmPrtFll, AllPrts_coll)
@@ -142,11 +142,11 @@ Public Class NxNativeRenamePrt_cls
                                 p.StartInfo = pinfo2
                                 p.Start()
                                 Dim output As String = p.StandardOutput.ReadToEnd()
+                                p.WaitForExit()
                                 Dim exitCode As Int32 = p.ExitCode
                                 If exitCode <> 0 Then
                                     retrunRename2.ErrMsg = String.Format("ExitCode:{0}.", p.ExitCode)
                                 End If
-                                p.WaitForExit()
                                 filePrt_fp.ListOfString_AddString(String.Format("key1New: {0} changename: {1} to {2} ResCode: {3}", ParsePath_N(STRU_DP_DPNE2),
                                                                                 ParsePath_N(renamedPart), ParsePath_N(STRU_DP_DPNE), p.ExitCode))
                             Catch ex As Exception
@@ -163,5 +163,5 @@ Public Class NxNativeRenamePrt_cls
 
     End Function
 
-    Private ReturnV As JF_Return_cls
+    Private ReturnV As New JF_Return_cls
 End Class

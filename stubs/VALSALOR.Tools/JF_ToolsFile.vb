@@ -91,15 +91,16 @@ Namespace VALSALOR.Tools
         End Function
 
         ''' <summary>
-        ''' File name without extension and without the given tail (ignoring case):
-        ''' ("C:\a\b_asm.prt", "_asm") gives "b".
+        ''' File name with the given tail cut from the end of its name (ignoring case), extension
+        ''' kept: ("C:\a\b_asm.prt", "_asm") gives "b.prt". NxNativeRenamePrt_cls joins it to the
+        ''' folder as the renamed part's DPNE and passes its NE to -change_name.
         ''' </summary>
         Public Function Parse_N_StrRemoveFromEnd(path As String, tail As String) As String
             Dim n = ParsePath_N(path)
             If Not String.IsNullOrEmpty(tail) AndAlso n.EndsWith(tail, StringComparison.OrdinalIgnoreCase) Then
                 n = n.Substring(0, n.Length - tail.Length)
             End If
-            Return n
+            Return n & ParsePath_E(path)
         End Function
 
 #End Region
