@@ -9,7 +9,8 @@ Namespace VALSALOR.Tools
 
         ''' <summary>
         ''' Replaces each %VAR% with the value of the environment variable VAR (name matched
-        ''' ignoring case); unknown variables are left as they are.
+        ''' ignoring case); unknown variables are left as they are. %UserName% and %ComputerName%
+        ''' fall back to the user and machine name where the environment lacks them.
         ''' </summary>
         Public Function StringEnvironValuesGet(s As String) As String
             If String.IsNullOrEmpty(s) Then Return s
@@ -25,6 +26,9 @@ Namespace VALSALOR.Tools
                                              End If
                                          Next
                                      End If
+                                     ' Windows always sets these two; elsewhere they come from the runtime.
+                                     If value Is Nothing AndAlso String.Equals(name, "UserName", StringComparison.OrdinalIgnoreCase) Then value = Environment.UserName
+                                     If value Is Nothing AndAlso String.Equals(name, "ComputerName", StringComparison.OrdinalIgnoreCase) Then value = Environment.MachineName
                                      Return If(value, m.Value)
                                  End Function)
         End Function

@@ -3,11 +3,21 @@
 Namespace JobManagerCSLib
 
     ''' <summary>
-    ''' A job running on a client host.
+    ''' A job running on a client host. Equal by value, as HostInfo_cls compares host snapshots
+    ''' (and their running jobs) by value.
     ''' </summary>
     <Serializable()>
     Public Class ExecutingJobInfo_cls
         Public Property Name As String
+
+        Public Overrides Function Equals(obj As Object) As Boolean
+            Dim other = TryCast(obj, ExecutingJobInfo_cls)
+            Return other IsNot Nothing AndAlso other.GetType() Is Me.GetType() AndAlso String.Equals(other.Name, Name)
+        End Function
+
+        Public Overrides Function GetHashCode() As Integer
+            Return If(Name Is Nothing, 0, Name.GetHashCode())
+        End Function
     End Class
 
 End Namespace
