@@ -50,37 +50,24 @@ Namespace VALSALOR.Tools
         ''' unreadable file gives Nothing.
         ''' </summary>
         Public Function ReadFromXML_DPNE(Of T)(file_DPNE As String, extraTypes As Type()) As T
-            ReturnValues = New JF_Return_cls
-            If Not File.Exists(file_DPNE) Then
-                ReturnValues.ErrMsg = $"file not found:{file_DPNE}"
-                Return Nothing
-            End If
-            Try
-                Using xr = XmlReader.Create(file_DPNE)
-                    Dim result = DirectCast(SerializerGet(GetType(T), extraTypes).Deserialize(xr), T)
-                    ReturnValues.ResultBol = True
-                    Return result
-                End Using
-            Catch ex As Exception
-                ReturnValues.Ex = ex
-                ReturnValues.ErrMsg = $"read xml file failed:{file_DPNE}"
-                Return Nothing
-            End Try
+            Return ReadFromXML_DPNE(Of T)(file_DPNE, Nothing, extraTypes)
         End Function
 
         ''' <summary>
-        ''' Reads the file as a T, decoding its text with the given encoding.
+        ''' Reads the file as a T, decoding its text with the given encoding (Nothing: as the XML
+        ''' declaration says).
         ''' </summary>
         Public Function ReadFromXML_DPNE(Of T)(file_DPNE As String, encoding As Encoding, extraTypes As Type()) As T
-            If encoding Is Nothing Then Return ReadFromXML_DPNE(Of T)(file_DPNE, extraTypes)
             ReturnValues = New JF_Return_cls
             If Not File.Exists(file_DPNE) Then
                 ReturnValues.ErrMsg = $"file not found:{file_DPNE}"
                 Return Nothing
             End If
             Try
-                Using sr As New StreamReader(file_DPNE, encoding, True)
-                    Dim result = DirectCast(SerializerGet(GetType(T), extraTypes).Deserialize(sr), T)
+                Dim settings As New XmlReaderSettings With {.CloseInput = True}
+                Using xr = If(encoding Is Nothing, XmlReader.Create(file_DPNE, settings),
+                              XmlReader.Create(New StreamReader(file_DPNE, encoding, True), settings))
+                    Dim result = DirectCast(SerializerGet(GetType(T), extraTypes).Deserialize(xr), T)
                     ReturnValues.ResultBol = True
                     Return result
                 End Using
