@@ -16,7 +16,7 @@ Public Class ObjectTypeDefinitions_Editor_cls
 
         ' value must be a DatsetObjectTypesList_cls that is not Nothing; Nothing fails when
         ' TC_Objecttypes is read.
-        Dim DatsetObjectTypesListO As DatsetObjectTypesList_cls = value 'Springt noch ein mal raus und setzt value
+        Dim DatsetObjectTypesListO As DatsetObjectTypesList_cls = VALSALOR.Tools.JF_Tools.CloneObject(value) 'Springt noch ein mal raus und setzt value
         Dim ActualCollectionValue As List(Of TCDatsetObjectTyp) = DatsetObjectTypesListO.TC_Objecttypes
 
         '--- Link CollektionEditorForm with the list of values ---
@@ -74,7 +74,7 @@ Public Class SAPObjectTypeDefinitions_Editor_cls
         '--- Save actual collection into List<Type>, Type is the editable value of the PropertyGrid Class ---
         Dim ResultCollection As New DatsetObjectTypesList_cls
 
-        Dim DatsetObjectTypesListO As DatsetObjectTypesList_cls = value 'Springt noch ein mal raus und setzt value
+        Dim DatsetObjectTypesListO As DatsetObjectTypesList_cls = VALSALOR.Tools.JF_Tools.CloneObject(value) 'Springt noch ein mal raus und setzt value
         Dim ActualCollectionValue As List(Of DatsetObjectTyp) = DatsetObjectTypesListO.Items
 
         '--- Link CollektionEditorForm with the list of values ---
