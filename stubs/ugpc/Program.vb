@@ -23,10 +23,10 @@
 ' order they first appear. One space per level because 002 takes the number of leading blanks
 ' as the level (NxBOMLine_cls.NestingLevel, NxBOMNode_cls.LevelsN). The structure of a
 ' component is repeated wherever it is used. E.g.
-'   /tmp/bom/top_asm.prt x 1
-'    /tmp/bom/sub_asm.prt x 2
-'     /tmp/bom/bolt.prt x 3
-'    /tmp/bom/plate.prt x 1
+'   /parts/top_asm.prt x 1
+'    /parts/sub_asm.prt x 2
+'     /parts/bolt.prt x 3
+'    /parts/plate.prt x 1
 ' Exit code: 0; 4 when a given part does not exist (what 002 takes for NX's "part does not
 ' exist"); 1 on other errors (message on stderr).
 
