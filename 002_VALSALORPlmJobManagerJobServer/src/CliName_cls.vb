@@ -310,7 +310,7 @@ Public Class ObjectDataSet_cls
                 ' order decides which record is returned. StartsWith here is case-sensitive,
                 ' unlike the Select Case matching above.
                 For Each encuniqueIdentifier As ObjectDataUniqueIdentifier_cls In Keys
-                    If encuniqueIdentifier.CLIName.ToString.StartsWith(clinameForMasterSearch_l) Then
+                    If encuniqueIdentifier.CLIName IsNot Nothing AndAlso encuniqueIdentifier.CLIName.ToString.StartsWith(clinameForMasterSearch_l) Then
                         objectData_l = Me.Item(encuniqueIdentifier)
                         Exit For
                     End If

@@ -16,6 +16,8 @@ Public Class ObjectCliName_cls
 #End Region
 
     Public Sub New()
+        Item = String.Empty
+        Rev = String.Empty
         ObjectId = String.Empty
         ObjectName = String.Empty
         ObjectTypeCLI = String.Empty
@@ -149,8 +151,8 @@ Public Class ObjectCliName_cls
     End Function
 
     ''' <summary>
-    ''' Item, Rev and ObjectId must not be Nothing here. The constructor sets only ObjectId, so Item
-    ''' and Rev must be assigned before SplitChar is read. ObjectTypeCLI is not checked.
+    ''' Item, Rev and ObjectId must not be Nothing here; the constructor sets them empty.
+    ''' ObjectTypeCLI is not checked.
     ''' </summary>
     Private Function IsSplitCharInUse(candidateChar As Char) As Boolean
         Return Item.Contains(candidateChar) OrElse
@@ -325,6 +327,7 @@ Public Class ObjectCliName_cls
                     SplitChar = "|"c
                     If Name_p.Contains(SplitChar) Then
                         SplitChar = "$"c
+                        Exit While
                     Else
                         Exit While
                     End If

@@ -24,6 +24,7 @@ Public Class ObjectNamesAndPackagesTests
         Assert.Equal({"A/B", "1", "@DB/A/B/1"}, {ir.Item, ir.Rev, ir.DefaultObjectCliName})
         Assert.Equal("@DB/P-100/A/master/P-100_A", ObjectCliName_cls.ObjectCliName_gen("P-100", "A", "P-100_A", "UGMASTER"))
         Assert.Equal("@DB/###UNK###/###UNK###", ObjectCliName_cls.Build("", "").ToString)
+        Assert.Equal("@DB$A/B@C#D|E$", ObjectCliName_cls.ItemIdCLI_gen("A/B@C#D|E$"))
 
         Dim native = ObjectCliName_cls.Parse("@FS/\\srv\share\part1.prt/FS")
         Assert.Equal({"\\srv\share\part1.prt", "FS", "part1.prt"}, {native.Item, native.Rev, native.ObjectName})
@@ -110,7 +111,7 @@ Public Class ObjectNamesAndPackagesTests
 
     <Fact>
     Public Sub ObjectSet_KeysAddUpdateAndLookUp()
-        Dim package As New JobDataObjectsPackage_cls
+        Dim package As New JobDataObjectsPackage_cls With {.JobData_Obj = New JobData_cls}
         Dim first = NewObject("puid1", "@DB/P-100/A", "I", "")
         Assert.True(package.AddObjectTry(first))
         Assert.False(package.AddObjectTry(NewObject("puid1", "@DB/P-100/A", "I", "OK-01")))
@@ -134,6 +135,12 @@ Public Class ObjectNamesAndPackagesTests
 
         ' An Item that is not there.
         Assert.False(package.ObjectDataTryGet(ObjectDataUniqueIdentifier_cls.FromObjectData(NewObject("puid9", "@DB/P-900/A", "I", "")), found))
+        Dim itemKey As New ObjectDataUniqueIdentifier_cls With {.ObjectClass = ObjectClass_enum.I, .CLIName = ObjectCliName_cls.Parse("@DB/W-300/B")}
+        Assert.False(package.ObjectDataTryGet(itemKey, found))
+        ' A record with no puid, table id or CLI name: its key gets an empty name.
+        Assert.True(package.AddObjectTry(New ObjectData_cls With {.ObjectClass = "I"}))
+        Assert.False(package.ObjectDataTryGet(itemKey, found))
+        Assert.True(package.WriteToXml(NewTempDir(), JobDataObjectsPackage_cls.JobDataXmlFileType.JobData3Temp_xml).ResultIsEverythingOk)
     End Sub
 
     <Fact>
