@@ -77,6 +77,7 @@ Public Class NxBOM_Analyse
                 ' Single parts (LevelsN = 0) are not cached, so every call for them runs ugpc
                 ' again.
                 If NxBOM_Struc IsNot Nothing AndAlso NxBOM_Struc.LevelsN > 0 Then
+                    NxBOMNodeCache.Remove(Part_DPNE_p)
                     AddToDic(NxBOM_Struc.Tree)
                     ' Relies on the top node's Part.Name being equal to Part_DPNE_p; otherwise the
                     ' lookup throws.
@@ -95,9 +96,8 @@ Public Class NxBOM_Analyse
 
     Private Sub AddToDic(NxBOMNodes As ICollection(Of NxBOMNode_cls))
         For Each element_NxBOMNodes In NxBOMNodes
-            ' Existing entries are never replaced; with caching off, a rerun of an already cached
-            ' part still returns the node stored earlier. A part used at several places keeps its
-            ' first occurrence in tree order.
+            ' Existing entries are not replaced here (Run drops the top part's entry first). A part
+            ' used at several places keeps its first occurrence in tree order.
             If Not NxBOMNodeCache.ContainsKey(element_NxBOMNodes.Part.Name) Then
                 NxBOMNodeCache.Add(element_NxBOMNodes.Part.Name, element_NxBOMNodes)
             End If

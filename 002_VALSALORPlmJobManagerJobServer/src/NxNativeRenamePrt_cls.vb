@@ -37,6 +37,7 @@ Public Class NxNativeRenamePrt_cls
     End Function
 
     Public Function run(Path_DP_p As String, ProgExec As String) As JF_Return_cls
+        ReturnV = New JF_Return_cls
         Dim filePrt_fp As New JF_FileProcessing_cls("")
         Dim allfiles_coll = IO.Directory.EnumerateFiles(Path_DP_p, "*.prt", IO.SearchOption.AllDirectories)
         Dim rg_afterRename = New Regex("_af$", RegexOptions.IgnoreCase Or RegexOptions.CultureInvariant)
@@ -74,7 +75,7 @@ Public Class NxNativeRenamePrt_cls
             Next
             Dim STRU_DP_N As String = Parse_N_StrRemoveFromEnd(asmPrtFll, "_asm")
             Dim STRU_DP_DPNE As String = IO.Path.Combine(ParsePath_DP(asmPrtFll), STRU_DP_N)
-            Dim retrunRename As New JF_Return_cls()
+            Dim retrunRename As JF_Return_cls = ReturnV
             Dim FileName As String
             Dim arguments As String
             FileName = ProgExec
@@ -123,7 +124,7 @@ Public Class NxNativeRenamePrt_cls
                     Dim STRU_DP_DPNE2 As String = IO.Path.Combine(ParsePath_DP(renamedPart2RenFrom), STRU_DP_N2)
                     For Each renameFiles As String In AllRenamedParts(renamedPart2RenFrom)
                         If renameFiles = renamedPart Then
-                            Dim retrunRename2 As New JF_Return_cls()
+                            Dim retrunRename2 As JF_Return_cls = ReturnV
                             Dim FileName As String
                             Dim arguments As String
                             FileName = ProgExec
@@ -163,5 +164,5 @@ Public Class NxNativeRenamePrt_cls
 
     End Function
 
-    Private ReturnV As New JF_Return_cls
+    Private ReturnV As JF_Return_cls
 End Class

@@ -75,9 +75,14 @@ Public Class NxTests
             Assert.Equal(3, node.CompsUniqueN)
             Assert.Equal(top & " x 1", File.ReadLines(Path.Combine(dir, "meta", "top", "top_asm_APStrc.txt")).First)
 
+            ' with the cache off the changed part is read again, and the cache then holds it
+            WritePart(top, "plate.prt")
+            Dim reread = NxBOM_Analyse.RunShared(top, loadOptions, "", False, False)
+            Assert.Equal({plate}, reread.ChildNodes.Select(Function(n) n.Part.Name))
+
             ' the part is gone: only the cache still knows it
             File.Delete(top)
-            Assert.Same(node, NxBOM_Analyse.RunShared(top, loadOptions, "", True, False))
+            Assert.Same(reread, NxBOM_Analyse.RunShared(top, loadOptions, "", True, False))
             Assert.Null(NxBOM_Analyse.RunShared(top, loadOptions, "", False, False))
         Finally
             Environment.SetEnvironmentVariable(subVar, Nothing)
@@ -101,6 +106,11 @@ Public Class NxTests
         WritePart(Path.Combine(dir, "frame_asm.prt"), "wheel_asm.prt", "bolt.prt")
         WritePart(Path.Combine(dir, "wheel_asm.prt"), "bolt.prt")
         WritePart(Path.Combine(dir, "bolt.prt"))
+        ' First a run on another folder with a rename program that is not there: the part is kept.
+        Dim failDir = NewTempDir()
+        WritePart(Path.Combine(failDir, "gear_asm.prt"))
+        Assert.False(NxNativeRenamePrt_cls.RunShared(failDir, Path.Combine(failDir, "no-such-program")).ResultIsEverythingOk)
+        Assert.True(File.Exists(Path.Combine(failDir, "gear_asm.prt")))
 
         Dim result = NxNativeRenamePrt_cls.RunShared(dir, StandIn("NxRenamePrt"))
 
