@@ -32,7 +32,7 @@ Public Class JobManagerMailConfigsEditor_cls
 
         ' No drop-down can be shown without this service, so the value comes back unchanged.
         If EditorService Is Nothing Then
-            Return MyBase.EditValue(provider, value)
+            Return value
         End If
 
         Dim listBox As New ListBox()

@@ -94,7 +94,7 @@ Public Class JobMgrActivStatusSelector
 		' Don't like this procedure but have not found a better way.
 
 		' The list of selected rules passed as Tag to the next dialog 'rulesEditor'
-		jobMgrActivStatusRulesCurrent_tblIds = CType(value, List(Of String))
+		jobMgrActivStatusRulesCurrent_tblIds = New List(Of String)(CType(value, List(Of String)))
 		selectionControl.Height = 250
 
 		' this dropdown have been prepaerd one time and kept alive for multiple uses

@@ -184,7 +184,7 @@ Public Class SiteGroupNamesList_Editor_cls : Inherits UITypeEditor
         ' Without the editor service, the base editor returns the value unchanged.
         EditorService = provider.GetService(GetType(IWindowsFormsEditorService))
         If EditorService Is Nothing Then
-            Return MyBase.EditValue(provider, value)
+            Return value
         End If
 
         Dim ListBox As New ListBox
@@ -235,7 +235,7 @@ Public Class SiteGroupMembersList_Editor_cls
         EditorService = provider.GetService(GetType(IWindowsFormsEditorService))
 
         If EditorService Is Nothing Then
-            Return MyBase.EditValue(provider, value)
+            Return value
         End If
 
         Dim CheckListBox As New CheckedListBox

@@ -421,7 +421,7 @@ Namespace SubActions
 			If String.IsNullOrEmpty(serializedParameterValues) Then Return
 
 			' Regex for parameter value
-			Const pattern As String = "^(?<ParamName>.+?):(?<Value>.*)$"
+			Const pattern As String = "^(?<ParamName>.+?):(?<Value>.*?)\r?$"
 
 			' Returns collection of 2, first Value is key, second value (also Regex.Match) is  the value   
 			Dim parameterValues = Regex.Matches(serializedParameterValues, pattern, RegexOptions.Multiline)

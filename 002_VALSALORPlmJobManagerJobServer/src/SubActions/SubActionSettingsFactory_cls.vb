@@ -230,7 +230,7 @@ Public Class SubActionSettingsFactory_cls
     ''' is cached after the first load.
     ''' </summary>
     Private Shared Function CLArgTypesTypesStaticGet(BinPublic_ClientServer_DP_p As String) As List(Of Type)
-        If CMDToolsDll_DPNE Is Nothing Then
+        If String.IsNullOrEmpty(CMDToolsDll_DPNE) Then
             CMDToolsDll_DPNE = VALSALOR.Tools.JF_ToolsFile.FileFindFirstFileInSubDir(BinPublic_ClientServer_DP_p, $"JobManager.CmdToolsLib.dll")
         End If
 
@@ -244,7 +244,7 @@ Public Class SubActionSettingsFactory_cls
     End Function
 
     Private Shared Function CLAGlobalTypeStaticGet(BinPublic_ClientServer_DP_p As String) As Type
-        If CMDToolsDll_DPNE Is Nothing Then
+        If String.IsNullOrEmpty(CMDToolsDll_DPNE) Then
             CMDToolsDll_DPNE = VALSALOR.Tools.JF_ToolsFile.FileFindFirstFileInSubDir(BinPublic_ClientServer_DP_p, $"JobManager.CmdToolsLib.dll")
         End If
         If File.Exists(CMDToolsDll_DPNE) Then

@@ -115,7 +115,7 @@ Namespace SubActions
       If SerializedParameters Is Nothing Then Return New Dictionary(Of String, String)
       ' The lazy name group splits at the first colon, so the line "Out:C:\a" gives name "Out" and
       ' value "C:\a". ToDictionary throws if a name appears twice.
-      Dim ParamDic As Dictionary(Of String, String) = Regex.Matches(SerializedParameters, "^(?<ParamName>.+?):(?<Value>.*)$", RegexOptions.Multiline).OfType(Of Match).ToDictionary(Of String, String)(Function(m) m.Groups("ParamName").Value, Function(m) m.Groups("Value").Value)
+      Dim ParamDic As Dictionary(Of String, String) = Regex.Matches(SerializedParameters, "^(?<ParamName>.+?):(?<Value>.*?)\r?$", RegexOptions.Multiline).OfType(Of Match).ToDictionary(Of String, String)(Function(m) m.Groups("ParamName").Value, Function(m) m.Groups("Value").Value)
       Return ParamDic
     End Function
     Public Function ParamListOfStringGet() As List(Of String)

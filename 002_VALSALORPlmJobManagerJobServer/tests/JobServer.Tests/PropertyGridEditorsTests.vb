@@ -1,4 +1,5 @@
 Imports System.ComponentModel
+Imports System.ComponentModel.Design
 Imports System.Drawing.Design
 Imports System.IO
 Imports System.Windows.Forms
@@ -15,6 +16,7 @@ Imports Xunit
 ''' and services, drop-downs shown in a window of their own, and the modal dialogs answered by a
 ''' user (a timer on the test's thread). One class, so no two of these windows are open at once.
 ''' </summary>
+<Collection("CmdToolsLib")>
 Public Class PropertyGridEditorsTests
 
 #Region "The grid and the user"
@@ -258,7 +260,9 @@ Public Class PropertyGridEditorsTests
                         afterEdit = state(box)
                     End Sub
 
-        Dim edited = New JobMgrActivStatusSelector().EditValue(site, site, New List(Of String) From {"2", "9"})
+        Dim current As New List(Of String) From {"2", "9"}
+        Dim edited = New JobMgrActivStatusSelector().EditValue(site, site, current)
+        Assert.Equal({"2", "9"}, current)
 
         Assert.Equal("1,2+,3", shown)
         Assert.Equal("1,2+,3+,4", afterEdit)
@@ -371,6 +375,8 @@ Public Class PropertyGridEditorsTests
         Assert.Equal({"smtp-main", "smtp-backup"}, picked.Shown)
         Assert.Equal("smtp-backup", picked.Value)
         Assert.Equal("smtp-main", DropDownPick(editor, Nothing, "smtp-main", Nothing).Value)
+        ' A grid without the editor service gets the value back unchanged.
+        Assert.Equal("smtp-main", editor.EditValue(Nothing, New ServiceContainer, "smtp-main"))
     End Sub
 
     <Fact>
@@ -411,6 +417,7 @@ Public Class PropertyGridEditorsTests
         Dim named = DropDownPick(New SiteGroupNamesList_Editor_cls, group, "Test", "Prod")
         Assert.Equal({"Dev", "Test", "Acc", "Prod"}, named.Shown)
         Assert.Equal("Prod", named.Value)
+        Assert.Equal("Test", New SiteGroupNamesList_Editor_cls().EditValue(Nothing, New ServiceContainer, "Test"))
 
         Dim sitesBefore = SiteGroupsDef_cls.CurrentSitesInJobManager
         SiteGroupsDef_cls.CurrentSitesInJobManager = New List(Of String) From {"tc10", "tc11", "tc12"}
@@ -425,6 +432,7 @@ Public Class PropertyGridEditorsTests
             Dim members = New SiteGroupMembersList_Editor_cls().EditValue(site, site, New List(Of String) From {"tc11", "gone"})
             Assert.Equal("tc10,tc11+,tc12", shown)
             Assert.Equal({"tc11", "tc12"}, CType(members, List(Of String)))
+            Assert.Same(members, New SiteGroupMembersList_Editor_cls().EditValue(Nothing, New ServiceContainer, members))
         Finally
             SiteGroupsDef_cls.CurrentSitesInJobManager = sitesBefore
         End Try

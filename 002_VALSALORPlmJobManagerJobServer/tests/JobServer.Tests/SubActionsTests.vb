@@ -7,14 +7,32 @@ Imports VALSALOR.PlmJobManager.JobServer.SubActions
 Imports Xunit
 
 ''' <summary>
-''' Sub-actions of the command-line tools, read from the stand-in JobManager.CmdToolsLib.dll.
-''' The factory keeps the first dll it finds and its types for the whole process, so every test
-''' that reaches the factory sits in this class and uses the one folder set up here, as the host
-''' program sets BinPublic_ClientServer_DP.
+''' The factory keeps the first dll it finds and its types for the whole process, so the test
+''' classes that reach it share this collection. Before any of them runs, the actions are asked
+''' for with a folder that holds no tools dll, as a drop-down opened before the tools folder is set.
 ''' </summary>
+<CollectionDefinition("CmdToolsLib")>
+Public Class CmdToolsLibCollection
+    Implements ICollectionFixture(Of ActionsBeforeToolsFolderSet)
+End Class
+
+Public Class ActionsBeforeToolsFolderSet
+    Public ReadOnly Actions As List(Of String) = SubActionSettingsFactory_cls.GetActions(TestSupport.NewTempDir())
+End Class
+
+''' <summary>
+''' Sub-actions of the command-line tools, read from the stand-in JobManager.CmdToolsLib.dll, in
+''' the one folder set up here, as the host program sets BinPublic_ClientServer_DP.
+''' </summary>
+<Collection("CmdToolsLib")>
 Public Class SubActionsTests
 
     Private Shared ReadOnly BinPublic_DP As String
+    Private ReadOnly ActionsBefore As ActionsBeforeToolsFolderSet
+
+    Public Sub New(actionsBefore_p As ActionsBeforeToolsFolderSet)
+        ActionsBefore = actionsBefore_p
+    End Sub
 
     Shared Sub New()
         BinPublic_DP = Path.Combine(TestSupport.NewTempDir(), "BinPublic")
@@ -30,6 +48,7 @@ Public Class SubActionsTests
 
     <Fact>
     Public Sub Factory_ReadsActionsSubActionsAndParametersFromTheToolsDll()
+        Assert.Empty(ActionsBefore.Actions)
         Assert.Equal({"FileCopy", "LogCleanup", "ReportExport"}, SubActionSettingsFactory_cls.GetActions(BinPublic_DP))
         Assert.Equal({"CopyFiles", "MoveFiles"}, SubActionSettingsFactory_cls.GetSubactions("FileCopy", BinPublic_DP))
 
@@ -73,6 +92,9 @@ Public Class SubActionsTests
         Dim copy = DirectCast(read.Clone(), SubActionSettings_cls)
         Assert.NotSame(read.Parameters, copy.Parameters)
         Assert.Equal(read.ParamListOfStringGet(), copy.ParamListOfStringGet())
+
+        read.SerializedParameters = "ReportFile:C:\Reports\week.csv" & vbCrLf & "Separator:," & vbCrLf
+        Assert.Equal({"-ReportFile", "C:\Reports\week.csv", "-Separator", ","}, read.ParamListOfStringGet())
     End Sub
 
     <Fact>
@@ -96,6 +118,8 @@ Public Class SubActionsTests
         Dim again = SubActionParameters.ParseFromXml(xml)
         again.DeserializeParameterValuesFromString("mode:slow" & Environment.NewLine & "Target:D:\Out")
         Assert.Equal("Mode:slow" & Environment.NewLine & "Target:D:\Out" & Environment.NewLine, again.SerializeParameterValuesToString())
+        again.DeserializeParameterValuesFromString("Mode:fast" & vbCrLf & "Target:E:\In" & vbCrLf)
+        Assert.Equal("Mode:fast" & Environment.NewLine & "Target:E:\In" & Environment.NewLine, again.SerializeParameterValuesToString())
     End Sub
 
     <Fact>
