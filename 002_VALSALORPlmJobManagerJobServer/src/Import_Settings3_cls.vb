@@ -551,7 +551,7 @@ Public Class Import_Settings3_cls
         ' Contains is a plain substring test on the text built so far. Option Compare Text does
         ' not affect it, so it is case-sensitive, and a type whose text already appears anywhere
         ' in the list is skipped.
-        If Not _ImpDsTypes_lp.Contains(TC_ObjectType_lp.DS_Types) And TC_ObjectType_lp.isActive Then
+        If TC_ObjectType_lp.DS_Types IsNot Nothing AndAlso Not _ImpDsTypes_lp.Contains(TC_ObjectType_lp.DS_Types) And TC_ObjectType_lp.isActive Then
           _ImpDsTypes_lp &= "'" & TC_ObjectType_lp.DS_Types & "',"
         End If
       Next

@@ -11,10 +11,8 @@ Public Class ProcessResultSections_cls
     End Sub
 
     Public Sub ResetToDefaultValues()
-        ' Leaves the group dictionary Nothing. Contains, ResSecsGet, ResultSecsObjRemove and
-        ' AddCopy create it, while ResultGroupGet, ResultSecGet and the list and clear members
-        ' expect it to exist. Default and the shared sections are kept.
-        Me.ResultSectionsDict = Nothing
+        ' Empties the group dictionary. Default and the shared sections are kept.
+        Me.ResultSectionsDict = New Dictionary(Of String, ResultSecs_cls)
     End Sub
     Private Property ResultSectionsDict As Dictionary(Of String, ResultSecs_cls)
 

@@ -47,7 +47,7 @@ Public Class UserAccessRules
 
         For Each rule In Rules
 
-            If rule.UserNameFrom = UserNameFrom Then
+            If rule.UserNameFrom = UserNameFrom AndAlso rule.UserNames IsNot Nothing Then
 
                 For Each MyUserName In rule.UserNames
 

@@ -24,7 +24,7 @@ Namespace MyAppl_Standards
 
                 ' Print multiple lines of stringbuilder
                 Dim FirstLine = True
-                For Each ObjectValueLine In JF_Tools.CTypeTryDefault(Of String)(ObjectValue_p.ToString, "").Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries)
+                For Each ObjectValueLine In JF_Tools.CTypeTryDefault(Of String)(ObjectValue_p.ToString, "").Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)
                     If FirstLine Then
                         If ObjectValueLine = "" Then
                             ObjectValueStr = JF_Tools.CTypeTryDefault(Of String)(ObjectValue_p.ToString, "")

@@ -380,6 +380,7 @@ Public Class ProcessGroup
             ' First pass covers excludes across all rules. One active exclude that evaluates true
             ' denies access, whatever any include says.
             For Each UserAccessRule In UserAccessRules
+                If UserAccessRule.AccessConditions Is Nothing Then Continue For
                 For Each ConditionValue In UserAccessRule.AccessConditions
                     If ConditionValue.IncludeExclude = UserAccessRule_cls.EvalValues_cls.InclExclude_Enum.Exclude Then
                         ' And, unlike AndAlso, still evaluates EvalBoolean when the condition is
@@ -394,6 +395,7 @@ Public Class ProcessGroup
             ' Second pass: the first active include that evaluates true grants access. Rule order
             ' and condition order decide which one is named in the message.
             For Each UserAccessRule In UserAccessRules
+                If UserAccessRule.AccessConditions Is Nothing Then Continue For
                 For Each ConditionValue In UserAccessRule.AccessConditions
                     If ConditionValue.IncludeExclude = UserAccessRule_cls.EvalValues_cls.InclExclude_Enum.Include Then
                         If ConditionValue.Active And ConditionValue.EvalBoolean Then

@@ -589,7 +589,7 @@ Namespace ProcessState
 			ElseIf procStateName.StartsWith("X") Then
 				Return ProcStateColors.X_Excluded
 			ElseIf procStateName.StartsWith("M") Then
-				Return ProcStateColors.M_Manual(procStateName.Length > 0)
+				Return ProcStateColors.M_Manual(procStateName.Length > 1)
 			ElseIf procStateName.StartsWith("P") Then
 				Return ProcStateColors.P_InProcess
 			ElseIf procStateName.EndsWith(".ERR") Then

@@ -21,6 +21,9 @@ Public Class ImportSettingsTests
                      settings.ObjectTypeLists.TC_Objecttypes.Select(Function(t) t.Name))
         Assert.Equal("DIRECTMODEL,DIRECTMODELASSEMBLY,STEP,STEPASSEMBLYFILE", settings.ObjectTypeLists.ToString())
         Assert.Equal("'JT','STEP'", settings.ImpDsTypes)
+        settings.ObjectTypeLists.TC_Objecttypes.Add(New TCDatsetObjectTyp) ' as the object type list editor's Add makes it
+        Assert.Equal("'JT','STEP'", settings.ImpDsTypes)
+        settings.ObjectTypeLists.TC_Objecttypes.RemoveAt(4)
         Assert.Equal("'STEP','StepAssembly','DirectModel','DirectModelAssembly'", settings.TCSQL_PDATASETTYPE_pdatasettype_name_2SiteDefault)
         Assert.Equal("'JTPART','ConfiguredAssembly','STEP','StepAssemblyFile'", settings.TCSQL_PREF_NAMES_pval_0_2SiteDefault)
 

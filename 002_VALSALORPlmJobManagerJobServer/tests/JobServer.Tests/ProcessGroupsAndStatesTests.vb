@@ -191,6 +191,7 @@ Public Class ProcessGroupsAndStatesTests
         include.VarNameHasValue = "12"
         include.Operater = ">"
         include.VarValue = "8"
+        group.UserAccessRules.Insert(0, New UserAccessRule_cls) ' as the collection editor's Add makes it
         Assert.True(group.UserAccessOk)
         include.Operater = "<"
         Assert.False(group.UserAccessOk)
@@ -243,6 +244,7 @@ Public Class ProcessGroupsAndStatesTests
         Assert.Equal(Color.LightGreen, colors("D.OK").Background)
         Assert.Equal(Color.GreenYellow, colors("d").Background)
         Assert.Equal(Color.White, colors("RUN").Background)
+        Assert.Equal({Color.Cyan, Color.FromArgb(0, 232, 232)}, {colors("M").Background, colors("M1").Background})
         Dim common = New ProcStates().Common.ToList
         Assert.Equal({Color.FromArgb(192, 0, 0), Color.White}, {common(3).BackgroundColor, common(3).ForegroundColor})
         Assert.Equal({Color.Yellow, Color.Black}, {common(5).BackgroundColor, common(5).ForegroundColor})

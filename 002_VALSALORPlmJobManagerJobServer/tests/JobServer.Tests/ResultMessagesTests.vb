@@ -38,6 +38,8 @@ Public Class ResultMessagesTests
 
         Dim sections As New ProcessResultSections_cls
         Assert.Equal("Default", sections.Default.Key)
+        Assert.Null(sections.ResultGroupGet(g1))
+        Assert.Empty(sections.ResultSecsKeysGet)
         sections.AddCopy(g1, True, True)
         sections.AddCopy(g2, False, False)
 

@@ -95,6 +95,8 @@ Public Class SmallRecordsTests
         Assert.Equal(label, MyAppl_Standards.PrintObject.ObjectText("Object", Nothing))
         Assert.Equal(label & "line 1" & vbCrLf & New String(" "c, 34) & "line 2",
                      MyAppl_Standards.PrintObject.ObjectText("Object", New StringBuilder("line 1" & vbCrLf & "  " & vbCrLf & vbCrLf & "line 2" & vbCrLf)))
+        Assert.Equal(label & "line 1" & vbCrLf & New String(" "c, 34) & "line 2",
+                     MyAppl_Standards.PrintObject.ObjectText("Object", New StringBuilder("line 1" & vbLf & "  " & vbLf & vbLf & "line 2" & vbLf)))
         Assert.Equal(New String("A"c, 33) & "~: 1", MyAppl_Standards.PrintObject.ObjectText(New String("A"c, 40), 1))
 
         Dim config As New MailServerConfig_cls With {.Name = "main"}

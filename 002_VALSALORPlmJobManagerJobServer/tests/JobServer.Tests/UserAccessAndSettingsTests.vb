@@ -13,13 +13,14 @@ Public Class UserAccessAndSettingsTests
     <Fact>
     Public Sub UserAccessRules_GiveGroupFilterOfCurrentOsUser()
         Dim rules As New UserAccessRules
+        rules.Rules.Add(New UserAccessRule With {.GroupFilterOS = "no user names"})
         rules.Rules.Add(New UserAccessRule With {.UserNameFrom = UserNameFromEnum.TeamCenter_NOT_yet_implemented, .UserNames = {"*"}, .GroupFilterOS = "tc"})
         rules.Rules.Add(New UserAccessRule With {.UserNames = {"nobody-else", Environment.UserName.ToUpper}, .GroupFilterOS = ";Design;O'Neil;"})
         rules.Rules.Add(New UserAccessRule With {.UserNames = {"*"}, .GroupFilterOS = "all"})
         Assert.Equal("Design;O'Neil", rules.GroupFilterGet())
         Assert.Equal("[ObjectGroup] IN ('Design','O''Neil')", rules.GroupFilterForWhereSQLGet())
 
-        rules.Rules.RemoveRange(1, 2)
+        rules.Rules.RemoveRange(2, 2)
         rules.Rules.Add(New UserAccessRule With {.UserNames = {"nobody-else"}, .GroupFilterOS = "x"})
         Assert.Equal("", rules.GroupFilterGet())
         Assert.Equal("", rules.GroupFilterForWhereSQLGet())
