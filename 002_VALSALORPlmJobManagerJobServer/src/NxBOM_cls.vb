@@ -77,7 +77,9 @@ Public Class NxBOM_Analyse
                 ' Single parts (LevelsN = 0) are not cached, so every call for them runs ugpc
                 ' again.
                 If NxBOM_Struc IsNot Nothing AndAlso NxBOM_Struc.LevelsN > 0 Then
-                    NxBOMNodeCache.Remove(Part_DPNE_p)
+                    For Each element_Node In NxBOM_Struc.AllNodesFlat
+                        NxBOMNodeCache.Remove(element_Node.Part.Name)
+                    Next
                     AddToDic(NxBOM_Struc.Tree)
                     ' Relies on the top node's Part.Name being equal to Part_DPNE_p; otherwise the
                     ' lookup throws.
@@ -96,8 +98,8 @@ Public Class NxBOM_Analyse
 
     Private Sub AddToDic(NxBOMNodes As ICollection(Of NxBOMNode_cls))
         For Each element_NxBOMNodes In NxBOMNodes
-            ' Existing entries are not replaced here (Run drops the top part's entry first). A part
-            ' used at several places keeps its first occurrence in tree order.
+            ' Existing entries are not replaced here (Run drops the entries of the parts it read
+            ' first). A part used at several places keeps its first occurrence in tree order.
             If Not NxBOMNodeCache.ContainsKey(element_NxBOMNodes.Part.Name) Then
                 NxBOMNodeCache.Add(element_NxBOMNodes.Part.Name, element_NxBOMNodes)
             End If
@@ -154,13 +156,17 @@ Public Class NxBOM_Analyse
                                         Dim directories As System.Collections.ObjectModel.ReadOnlyCollection(Of String) = Nothing
                                         'suche , ob Datei in 2 Ebene UnterPath
                                         SearchPath = SearchPath.TrimEnd(New Char() {"."c})
-                                        directories = My.Computer.FileSystem.GetDirectories _
-                                            (SearchPath)
-                                        For Each element_dir In directories
-                                            If JF_ToolsFile.FileFindFirstFileInSubDir(element_dir, "*.prt") <> "" Then
-                                                LoadOptionSearchPath &= $"-p""{element_dir}"" "
-                                            End If
-                                        Next
+                                        Try
+                                            directories = My.Computer.FileSystem.GetDirectories _
+                                                (SearchPath)
+                                            For Each element_dir In directories
+                                                If JF_ToolsFile.FileFindFirstFileInSubDir(element_dir, "*.prt") <> "" Then
+                                                    LoadOptionSearchPath &= $"-p""{element_dir}"" "
+                                                End If
+                                            Next
+                                        Catch ex As Exception
+                                            ' A folder that cannot be listed is skipped, like a missing one below.
+                                        End Try
                                     Else
                                         If SearchPath.StartsWith("${") Then
 
@@ -169,9 +175,9 @@ Public Class NxBOM_Analyse
                                             SearchPath = SearchPath.Replace(" ", "").Replace("${", "%").Replace("}", "%")
                                             SearchPath = VALSALOR.Tools.JF_ToolsString.StringEnvironValuesGet(SearchPath)
                                         End If
-                                        ' The parent directory is what gets added, e.g.
+                                        ' The directory is added without a trailing separator, e.g.
                                         ' "C:\parts\" gives "C:\parts".
-                                        SearchPath_Directory = Path.GetDirectoryName(SearchPath)
+                                        SearchPath_Directory = SearchPath.TrimEnd("\"c, "/"c)
                                         If SearchPath_Directory <> "" AndAlso Directory.Exists(SearchPath_Directory) Then
                                             LoadOptionSearchPath &= $"-p""{SearchPath_Directory}"" "
                                         End If
@@ -208,23 +214,24 @@ Public Class NxBOM_Analyse
         procStartInfo.RedirectStandardOutput = True
 
         Try
-            Dim proc As New System.Diagnostics.Process()
-            proc.StartInfo = procStartInfo
-            ' Output is read to the end before waiting, so a full output pipe cannot block ugpc
-            ' while this process waits.
-            proc.Start()
-            ' Get the output into a string
-            NxBOMString = proc.StandardOutput.ReadToEnd
-            ' Wait for the process to complete before your continue
-            proc.WaitForExit()
-            Select Case proc.ExitCode
-                Case 0 'Everything went OK.
-                ' Exit code 4 counts as success; its output may be empty, and an empty BOM then
-                ' leads Run to return Nothing.
-                Case 4 'Part does not exist. Statistics file will be saved no files found and nothing found in message. inf" 
-                Case Else
-                    RunResult_r.ErrMsg = $"ExitCode:{proc.ExitCode}." 'Runterladen der NXBOM Struktur
-            End Select
+            Using proc As New System.Diagnostics.Process()
+                proc.StartInfo = procStartInfo
+                ' Output is read to the end before waiting, so a full output pipe cannot block ugpc
+                ' while this process waits.
+                proc.Start()
+                ' Get the output into a string
+                NxBOMString = proc.StandardOutput.ReadToEnd
+                ' Wait for the process to complete before your continue
+                proc.WaitForExit()
+                Select Case proc.ExitCode
+                    Case 0 'Everything went OK.
+                    ' Exit code 4 counts as success; its output may be empty, and an empty BOM then
+                    ' leads Run to return Nothing.
+                    Case 4 'Part does not exist. Statistics file will be saved no files found and nothing found in message. inf" 
+                    Case Else
+                        RunResult_r.ErrMsg = $"ExitCode:{proc.ExitCode}." 'Runterladen der NXBOM Struktur
+                End Select
+            End Using
             If RunResult_r.ResultIsEverythingOk Then NxBOM_fp_r.ContentSetByString(NxBOMString)
 
             'check for system.logs
@@ -283,7 +290,7 @@ Public Class NxBOM_Analyse
     End Function
 
     ''' <summary>
-    ''' Drops the last two tokens ("X" and the count) and joins the rest without spaces: "
+    ''' Drops the last two tokens ("X" and the count) and joins the rest with one space: "
     ''' Teil_0722.prt X 2" gives "Teil_0722.prt". Fewer than three tokens give "".
     ''' </summary>
     Public Shared Function GetPart_DPNE(BOMLine_p As String) As String
@@ -291,7 +298,7 @@ Public Class NxBOM_Analyse
         Dim BOMLineSplit As String() = BOMLine_p.Trim.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
         Dim Result As String = ""
         For i As Integer = 0 To BOMLineSplit.Length - 3
-            Result &= BOMLineSplit(i)
+            Result &= If(i > 0, " ", "") & BOMLineSplit(i)
         Next
         Return Result
     End Function

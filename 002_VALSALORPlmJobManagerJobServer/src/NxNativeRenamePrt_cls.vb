@@ -15,8 +15,8 @@ Imports System.Text.RegularExpressions
 ''' </summary>
 Public Class NxNativeRenamePrt_cls
     ''' <summary>
-    ''' Shared, yet reset by every constructor. Keys are assembly paths; values are the assembly
-    ''' names found in that assembly's structure listing.
+    ''' Shared, yet reset by every constructor and every run. Keys are assembly paths; values are
+    ''' the assembly names found in that assembly's structure listing.
     ''' </summary>
     Private Shared AllRenamedParts As Dictionary(Of String, List(Of String))
 
@@ -25,8 +25,8 @@ Public Class NxNativeRenamePrt_cls
     End Sub
 
     ''' <summary>
-    ''' The Static instance lives for the process, so AllRenamedParts keeps entries across
-    ''' calls.
+    ''' The Static instance lives for the process; each run starts with an empty
+    ''' AllRenamedParts.
     ''' </summary>
     Public Shared Function RunShared(Path_DP_p As String, ProgExec As String) As JF_Return_cls
         Static NxNativeRenamePrt_bo As NxNativeRenamePrt_cls = Nothing
@@ -38,6 +38,7 @@ Public Class NxNativeRenamePrt_cls
 
     Public Function run(Path_DP_p As String, ProgExec As String) As JF_Return_cls
         ReturnV = New JF_Return_cls
+        AllRenamedParts.Clear()
         Dim filePrt_fp As New JF_FileProcessing_cls("")
         Dim allfiles_coll = IO.Directory.EnumerateFiles(Path_DP_p, "*.prt", IO.SearchOption.AllDirectories)
         Dim rg_afterRename = New Regex("_af$", RegexOptions.IgnoreCase Or RegexOptions.CultureInvariant)
@@ -63,11 +64,11 @@ Public Class NxNativeRenamePrt_cls
             'alle enthaltene Drawings
             Dim AllPrts_coll = New List(Of String)
             For Each line As String In FileReader_fp.ListOfString
-                ' Case-insensitive. The third whitespace field from the end is taken as the
-                ' name; runs of spaces yield empty fields and shift that position.
+                ' Case-insensitive. The whitespace fields before the last two ("x" and the count)
+                ' are joined back into the name, so a name with spaces stays whole.
                 If line.ToLower.Contains("_asm.prt") Then
                     Dim arrOfLine = line.Split()
-                    Dim lineFullnameWithoutExtension As String = arrOfLine(arrOfLine.Length - 3)
+                    Dim lineFullnameWithoutExtension As String = String.Join(" ", arrOfLine, 0, arrOfLine.Length - 2).Trim()
                     Dim fpLine As String = asmPrtFll
                     filePrt_fp.ListOfString_AddString(String.Format("füge der datei {0} folgende line: {1}", fpLine, lineFullnameWithoutExtension))
                     AllPrts_coll.Add(lineFullnameWithoutExtension)
@@ -81,32 +82,32 @@ Public Class NxNativeRenamePrt_cls
             FileName = ProgExec
             ' The tool writes to the same folder, under Parse_N_StrRemoveFromEnd(path,
             ' "_asm").
-            arguments = String.Format("{0} -o {1}", asmPrtFll, STRU_DP_DPNE)
+            arguments = String.Format("""{0}"" -o ""{1}""", asmPrtFll, STRU_DP_DPNE)
             filePrt_fp.ListOfString_AddString(String.Format("arg: {0}", arguments))
             Dim pinfo As New ProcessStartInfo(FileName, arguments)
             pinfo.UseShellExecute = False
             pinfo.CreateNoWindow = False
             pinfo.RedirectStandardOutput = True
             Try
-                Dim p = New Process()
-                p.StartInfo = pinfo
-                p.Start()
-                ' Stdout is read to its end before waiting, so a full pipe cannot block the
-                ' tool.
-                Dim output As String = p.StandardOutput.ReadToEnd()
-                p.WaitForExit()
-                Dim exitCode As Int32 = p.ExitCode
-                If exitCode <> 0 Then
-                    retrunRename.ErrMsg = String.Format("ExitCode:{0}.", p.ExitCode)
-                End If
-                ' The entry is added whatever the exit code. A path already present makes Add
-                ' throw, the catch records it, and the original is kept.
-                AllRenamedParts.Add(asmPrtFll, AllPrts_coll)
-                ' The original is deleted only when the renamed output exists.
-                If IO.File.Exists(STRU_DP_DPNE) Then
-                    IO.File.Delete(asmPrtFll)
-                End If
-                filePrt_fp.ListOfString_AddString(asmPrtFll & " wurde umbenannt")
+                Using p = New Process()
+                    p.StartInfo = pinfo
+                    p.Start()
+                    ' Stdout is read to its end before waiting, so a full pipe cannot block the
+                    ' tool.
+                    Dim output As String = p.StandardOutput.ReadToEnd()
+                    p.WaitForExit()
+                    Dim exitCode As Int32 = p.ExitCode
+                    If exitCode <> 0 Then
+                        retrunRename.ErrMsg = String.Format("ExitCode:{0}.", p.ExitCode)
+                    End If
+                    ' The entry is added whatever the exit code.
+                    AllRenamedParts.Add(asmPrtFll, AllPrts_coll)
+                    ' The original is deleted only when the renamed output exists.
+                    If IO.File.Exists(STRU_DP_DPNE) Then
+                        IO.File.Delete(asmPrtFll)
+                    End If
+                    filePrt_fp.ListOfString_AddString(asmPrtFll & " wurde umbenannt")
+                End Using
             Catch ex As Exception
                 retrunRename.Ex = ex
             End Try
@@ -128,10 +129,10 @@ Public Class NxNativeRenamePrt_cls
                             Dim FileName As String
                             Dim arguments As String
                             FileName = ProgExec
-                            arguments = String.Format("{0} -o {1}", STRU_DP_DPNE2, STRU_DP_DPNE2)
+                            arguments = String.Format("""{0}"" -o ""{1}""", STRU_DP_DPNE2, STRU_DP_DPNE2)
 
                             'append the argumen4t for renaming----------
-                            arguments = arguments & String.Format(" -change_name {0} {1}", ParsePath_NE(renamedPart), ParsePath_NE(STRU_DP_DPNE))
+                            arguments = arguments & String.Format(" -change_name ""{0}"" ""{1}""", ParsePath_NE(renamedPart), ParsePath_NE(STRU_DP_DPNE))
 
                             filePrt_fp.ListOfString_AddString(String.Format("arg: {0}", arguments))
                             Dim pinfo2 As New ProcessStartInfo(FileName, arguments)
@@ -139,17 +140,18 @@ Public Class NxNativeRenamePrt_cls
                             pinfo2.CreateNoWindow = False
                             pinfo2.RedirectStandardOutput = True
                             Try
-                                Dim p = New Process()
-                                p.StartInfo = pinfo2
-                                p.Start()
-                                Dim output As String = p.StandardOutput.ReadToEnd()
-                                p.WaitForExit()
-                                Dim exitCode As Int32 = p.ExitCode
-                                If exitCode <> 0 Then
-                                    retrunRename2.ErrMsg = String.Format("ExitCode:{0}.", p.ExitCode)
-                                End If
-                                filePrt_fp.ListOfString_AddString(String.Format("key1New: {0} changename: {1} to {2} ResCode: {3}", ParsePath_N(STRU_DP_DPNE2),
-                                                                                ParsePath_N(renamedPart), ParsePath_N(STRU_DP_DPNE), p.ExitCode))
+                                Using p = New Process()
+                                    p.StartInfo = pinfo2
+                                    p.Start()
+                                    Dim output As String = p.StandardOutput.ReadToEnd()
+                                    p.WaitForExit()
+                                    Dim exitCode As Int32 = p.ExitCode
+                                    If exitCode <> 0 Then
+                                        retrunRename2.ErrMsg = String.Format("ExitCode:{0}.", p.ExitCode)
+                                    End If
+                                    filePrt_fp.ListOfString_AddString(String.Format("key1New: {0} changename: {1} to {2} ResCode: {3}", ParsePath_N(STRU_DP_DPNE2),
+                                                                                    ParsePath_N(renamedPart), ParsePath_N(STRU_DP_DPNE), p.ExitCode))
+                                End Using
                             Catch ex As Exception
                                 retrunRename2.Ex = ex
                             End Try

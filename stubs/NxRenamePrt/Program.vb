@@ -2,7 +2,7 @@
 ' NX is not on this machine, so the "parts" are the text files of the ugpc stand-in
 ' (stubs/ugpc/Program.vb: one component file name per line, # starts a comment line).
 '
-' Command line, as NxNativeRenamePrt_cls builds it (paths not quoted):
+' Command line, as NxNativeRenamePrt_cls builds it (each path and name in double quotes):
 '   NxRenamePrt <part> -o <newPart>
 '       writes the part under its new name: the lines of <part> are copied to <newPart>;
 '   NxRenamePrt <part> -o <newPart> -change_name <old> <new>

@@ -75,6 +75,11 @@ Public Class NxTests
             Assert.Equal(3, node.CompsUniqueN)
             Assert.Equal(top & " x 1", File.ReadLines(Path.Combine(dir, "meta", "top", "top_asm_APStrc.txt")).First)
 
+            ' with the cache off a changed component is read again too, and the cache then holds it
+            WritePart(subAsm, "bolt.prt")
+            NxBOM_Analyse.RunShared(top, loadOptions, "", False, False)
+            Assert.Equal(1, NxBOM_Analyse.RunShared(subAsm, loadOptions, "", True, False).ChildNodes.Single.Part.Count)
+
             ' with the cache off the changed part is read again, and the cache then holds it
             WritePart(top, "plate.prt")
             Dim reread = NxBOM_Analyse.RunShared(top, loadOptions, "", False, False)
@@ -101,10 +106,16 @@ Public Class NxTests
     End Sub
 
     <Fact>
+    Sub NxBOM_PartOfABOMLineKeepsTheSpaceInItsName()
+        Assert.Equal("C:\parts folder\Teil 0722.prt", NxBOM_Analyse.GetPart_DPNE("   C:\parts folder\Teil 0722.prt X 2"))
+    End Sub
+
+    <Fact>
     Sub NxNativeRename_RenamesAssembliesWithoutAsmAndTheReferencesToThem()
-        Dim dir = NewTempDir()
-        WritePart(Path.Combine(dir, "frame_asm.prt"), "wheel_asm.prt", "bolt.prt")
-        WritePart(Path.Combine(dir, "wheel_asm.prt"), "bolt.prt")
+        ' a folder and an assembly with a space in their names
+        Dim dir = Path.Combine(NewTempDir(), "parts folder")
+        WritePart(Path.Combine(dir, "frame_asm.prt"), "front wheel_asm.prt", "bolt.prt")
+        WritePart(Path.Combine(dir, "front wheel_asm.prt"), "bolt.prt")
         WritePart(Path.Combine(dir, "bolt.prt"))
         ' First a run on another folder with a rename program that is not there: the part is kept.
         Dim failDir = NewTempDir()
@@ -115,9 +126,9 @@ Public Class NxTests
         Dim result = NxNativeRenamePrt_cls.RunShared(dir, StandIn("NxRenamePrt"))
 
         Assert.True(result.ResultIsEverythingOk)
-        Assert.Equal({"bolt.prt", "frame.prt", "wheel.prt"}, Directory.GetFiles(dir, "*.prt").Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
-        Assert.Equal({"wheel.prt", "bolt.prt"}, File.ReadAllLines(Path.Combine(dir, "frame.prt")))
-        Assert.Equal({"bolt.prt"}, File.ReadAllLines(Path.Combine(dir, "wheel.prt")))
+        Assert.Equal({"bolt.prt", "frame.prt", "front wheel.prt"}, Directory.GetFiles(dir, "*.prt").Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
+        Assert.Equal({"front wheel.prt", "bolt.prt"}, File.ReadAllLines(Path.Combine(dir, "frame.prt")))
+        Assert.Equal({"bolt.prt"}, File.ReadAllLines(Path.Combine(dir, "front wheel.prt")))
     End Sub
 
     <Fact>
