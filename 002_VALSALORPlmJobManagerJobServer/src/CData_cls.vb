@@ -237,7 +237,7 @@ Public Class GenericValue_cls
         If Me.Value IsNot Nothing Then Me.Type = Me.Value.GetType
     End Sub
 
-    Public Const DateTimeFormat = "yyyy-MM-dd HH:mm:ss.mmm"
+    Public Const DateTimeFormat = "yyyy-MM-dd HH:mm:ss.fff"
 
     Property Name As String = ""
     Property Value As Object = Nothing

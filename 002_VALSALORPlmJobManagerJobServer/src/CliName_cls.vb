@@ -369,9 +369,9 @@ Public Class ObjectDataSet_cls
     End Function
 
     ''' <summary>
-    ''' Each step computes h = ((h * 397) Xor hash) And &amp;HFFFFFFFF, where &amp;H18D is 397. For
-    ''' value hashes 5 then 7 from h = 0, the result is 5, then 1985 Xor 7 = 1990. Keeping h below
-    ''' 2^32 means h * 397 never overflows Long. Values that are Nothing are skipped.
+    ''' Each step computes h = (h + hash) And &amp;HFFFFFFFF, so the order of the values does not
+    ''' matter, as in Equals. For value hashes 5 then 7 from h = 0, the result is 5, then 12.
+    ''' Values that are Nothing are skipped.
     ''' </summary>
     Public Overloads Overrides Function GetHashCode() As Integer
         Dim toHashCode_l As Long = 0
@@ -386,9 +386,9 @@ Public Class ObjectDataSet_cls
 
     Private Shared Sub AddHashCode(ofObject As Object, ByRef toHashCode As Long)
         If Not ofObject Is Nothing Then
-            ' Xor sign-extends a negative GetHashCode to Long, and the mask cuts it back to 32
+            ' A negative GetHashCode is sign-extended to Long, and the mask cuts the sum back to 32
             ' bits.
-            toHashCode = ((toHashCode * &H18D) Xor ofObject.GetHashCode) And CLng(UInteger.MaxValue)
+            toHashCode = (toHashCode + ofObject.GetHashCode) And CLng(UInteger.MaxValue)
         End If
     End Sub
 
@@ -427,11 +427,9 @@ Public Class ObjectDataUniqueIdentifier_cls
             objectDataUniqueIdentifier_l.ObjectPuid = ObjectData_p.Objects_tbl_ID.ToString
             If objectDataUniqueIdentifier_l.ObjectPuid = "" Then
                 objectDataUniqueIdentifier_l.ObjectPuid = ObjectData_p.ObjectCliName
-                If objectDataUniqueIdentifier_l.ObjectPuid = "" Then
-                    ObjectCliName_cls.TryParse(ObjectData_p.ObjectCliName, objectDataUniqueIdentifier_l.CLIName)
-                End If
             End If
         End If
+        ObjectCliName_cls.TryParse(ObjectData_p.ObjectCliName, objectDataUniqueIdentifier_l.CLIName)
 
         ' Option Compare Text makes these matches case-insensitive, so "ds" gives DS. Any other
         ' text, including empty or Nothing, gives unknown.

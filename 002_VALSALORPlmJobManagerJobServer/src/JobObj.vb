@@ -70,10 +70,11 @@ Public Class ObjectCliName_cls
     Public Shared ReadOnly Property ItemIdCLI_gen(ItemId_p As String) As String
         Get
             ' Static locals keep the last id and its result between calls, so the cache holds a
-            ' single entry shared by all callers.
+            ' single entry shared by all callers. The ids compare case-sensitively, so an id that
+            ' differs only in case gets its own name.
             Static ItemIdCLI_lp As String = ""
             Static ItemId_lp As String = ""
-            If ItemId_lp <> ItemId_p Then
+            If StrComp(ItemId_lp, ItemId_p, CompareMethod.Binary) <> 0 Then
                 ItemIdCLI_lp = "@DB" & CLISeperatorGet(ItemId_p) & ItemId_p
                 ItemId_lp = ItemId_p
             End If

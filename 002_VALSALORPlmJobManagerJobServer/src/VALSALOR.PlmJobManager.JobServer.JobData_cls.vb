@@ -129,8 +129,9 @@ Public Class JobDataObjectsPackage_cls
             End If
         Next
         ' 1/1/1900 is treated as "end not set yet". Only then is the end time stamped with the
-        ' current local time, so an existing end time is kept.
-        If Me.JobData_Obj.ProcessEntireTimeEnd = #1/1/1900# Then
+        ' current local time, so an existing end time is kept. A package without job data is
+        ' written without it.
+        If Me.JobData_Obj IsNot Nothing AndAlso Me.JobData_Obj.ProcessEntireTimeEnd = #1/1/1900# Then
             Me.JobData_Obj.ProcessEntireTimeEnd = Now
         End If
 

@@ -136,7 +136,7 @@ Namespace ClientCommunication
 
         Public ReadOnly Property ExecutingJobsCurrentN() As Long
             Get
-                Return CTypeTryDefault(Of Long)(ExecutingJobsCurrent.Length, 0L)
+                Return CTypeTryDefault(Of Long)(ExecutingJobsCurrent?.Length, 0L)
             End Get
         End Property
 
@@ -538,8 +538,8 @@ Namespace ClientCommunication
 #Region "Methods - ToString()"
 
         ''' <summary>
-        ''' One line of "Key=value;" pairs for logs. ExecutingJobsCurrent must be set; an empty
-        ''' array gives "CurrentExecutingJobs=0;".
+        ''' One line of "Key=value;" pairs for logs. An unset or empty ExecutingJobsCurrent gives
+        ''' "CurrentExecutingJobs=0;".
         ''' </summary>
         Public Overrides Function ToString() As String
 
@@ -547,9 +547,9 @@ Namespace ClientCommunication
             Dim CurrentExecutingJobsString As New Text.StringBuilder
 
             ' Count first, then each job name after a slash. Two jobs named A and B give "2/A/B".
-            CurrentExecutingJobsString.Append(ExecutingJobsCurrent.Length)
+            CurrentExecutingJobsString.Append(ExecutingJobsCurrentN)
 
-            For Each CurrEJob In ExecutingJobsCurrent
+            For Each CurrEJob In If(ExecutingJobsCurrent, {})
                 CurrentExecutingJobsString.Append("/").Append(CurrEJob.Name)
             Next
 

@@ -375,6 +375,13 @@ Namespace ProcessState
 			Return Me.Name = p.Name
 		End Function 'Equals
 
+		''' <summary>
+		''' Ignores case like Equals, so equal names give equal hash codes.
+		''' </summary>
+		Public Overrides Function GetHashCode() As Integer
+			Return StringComparer.CurrentCultureIgnoreCase.GetHashCode(If(Me.Name, ""))
+		End Function
+
 		Public Overloads Function Equals1(ByVal other As ProcStateCol) As Boolean Implements IEquatable(Of ProcStateCol).Equals
 			If Not other Is Nothing Then
 				Return (Me.Name = other.Name)
@@ -402,7 +409,7 @@ Namespace ProcessState
 			End Function
 
 			Public Overloads Function GetHashCode(obj As ProcStateCol) As Integer Implements System.Collections.Generic.IEqualityComparer(Of ProcStateCol).GetHashCode
-				Return obj.Name.GetHashCode()
+				Return obj.GetHashCode()
 			End Function
 
 		End Class

@@ -453,10 +453,10 @@ Private Shared Debug_NLog As NLog.Logger = NLog.LogManager.GetCurrentClassLogger
   Shared Function ObjectPuid_SAP_Key_map(ObjectPuid_p As String, SAPKey_p As String) As Boolean
     'chack if equal string
     If ObjectPuid_p = SAPKey_p Then Return True
-    ' An empty separator array splits on white space, not on "/". With a limit of 3, the last part
-    ' keeps the rest of the string; for example, "S A B K" gives "S", "A", "B K".
-    Dim ObjectPuid_p_Array As String() = ObjectPuid_p.Split(New String() {}, 3, System.StringSplitOptions.RemoveEmptyEntries)
-    Dim SAPKey_p_Array As String() = SAPKey_p.Split(New String() {}, 3, System.StringSplitOptions.RemoveEmptyEntries)
+    ' Split on "/". With a limit of 3, the last part keeps the rest of the string; for example,
+    ' "/S/A/B/K" gives "S", "A", "B/K".
+    Dim ObjectPuid_p_Array As String() = ObjectPuid_p.Split(New String() {"/"}, 3, System.StringSplitOptions.RemoveEmptyEntries)
+    Dim SAPKey_p_Array As String() = SAPKey_p.Split(New String() {"/"}, 3, System.StringSplitOptions.RemoveEmptyEntries)
     'check if at least two levels if yes check if last level identical then it the key is identical 
     If ObjectPuid_p_Array.Count > 1 And SAPKey_p_Array.Count > 1 Then 'src: /VALSALOR(ProgramName)/ActivePlant/SAPKEY 
       If ObjectPuid_p_Array(0) = SAPKey_p_Array(0) Then 'check if same server

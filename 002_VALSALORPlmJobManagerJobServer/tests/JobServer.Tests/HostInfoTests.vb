@@ -59,6 +59,11 @@ Public Class HostInfoTests
         Assert.Equal(cpu.Message_Usage, back.CPUUtilizationResultGet(New HostCPUUtilizationSettings_cls With {.CpuUtilizationCheckOK = 70, .CpuUtilizationCheckERR = 90}).Message_Usage)
         back.SystemLoadTotalLast15Minutes.CPU.Average = 31
         Assert.NotEqual(host, back)
+
+        ' A host that has not been given its jobs yet.
+        Dim idle As New HostInfo_cls
+        Assert.Equal(0L, idle.ExecutingJobsCurrentN)
+        Assert.Contains(";CurrentExecutingJobs=0;", idle.ToString)
     End Sub
 
     <Fact>

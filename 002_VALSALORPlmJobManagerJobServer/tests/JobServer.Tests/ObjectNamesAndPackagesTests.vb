@@ -82,11 +82,18 @@ Public Class ObjectNamesAndPackagesTests
         Dim read = JobDataObjectsPackage_cls.ReadFromXml(jobDir, JobDataObjectsPackage_cls.JobDataXmlFileType.JobData2Result_xml)
         Assert.Equal(package, read)
         Dim ds As ObjectData_cls = Nothing
-        Assert.True(read.ObjectDataTryGet(ObjectDataUniqueIdentifier_cls.FromObjectData(NewObject("puidDS1", "", "DS", "")), ds))
+        Assert.True(read.ObjectDataTryGet(ObjectDataUniqueIdentifier_cls.FromObjectData(NewObject("puidDS1", "@DB/P-100/A/master/P-100_A", "DS", "")), ds))
         Assert.Equal({"ERR-12", "D.ERR"}, {ds.ProcessData_Obj.ProcessResultCode, ds.ObjectProcStateColStatusCur})
         Dim ir = read.ObjectDataSet_Obj.Values.Single(Function(o) o.ObjectPuid = "puidIR1")
         Assert.Equal({"@DB/Grüße-€/A", "UNK-01", "D"}, {ir.ObjectCliName, ir.ProcessData_Obj.ProcessResultCode, ir.ObjectProcStateColStatusCur})
         Assert.InRange(read.JobData_Obj.ProcessEntireTimeEnd, Now.AddMinutes(-5), Now)
+        ' The same records added in another order: an equal set with an equal hash.
+        Dim reordered As New ObjectDataSet_cls
+        For Each o In package.ObjectDataSet_Obj.Values.Reverse
+            reordered.AddObjectTry(o)
+        Next
+        Assert.True(package.ObjectDataSet_Obj.Equals(reordered))
+        Assert.Equal(package.ObjectDataSet_Obj.GetHashCode, reordered.GetHashCode)
 
         Assert.True(package.MoveToXml(jobDir, JobDataObjectsPackage_cls.JobDataXmlFileType.JobData2Result_xml, doneDir).ResultIsEverythingOk)
         Assert.False(File.Exists(file_DPNE))
@@ -101,6 +108,8 @@ Public Class ObjectNamesAndPackagesTests
         Dim package As New JobDataObjectsPackage_cls With {.JobData_Obj = New JobData_cls With {.ProcessEntireTimeEnd = endTime}}
         Assert.True(package.WriteToXml(jobDir, JobDataObjectsPackage_cls.JobDataXmlFileType.JobData1ToProcess_xml).ResultIsEverythingOk)
         Assert.Equal(endTime, JobDataObjectsPackage_cls.ReadFromXml(jobDir, JobDataObjectsPackage_cls.JobDataXmlFileType.JobData1ToProcess_xml).JobData_Obj.ProcessEntireTimeEnd)
+        ' A package without job data is written too.
+        Assert.True(New JobDataObjectsPackage_cls().WriteToXml(jobDir, JobDataObjectsPackage_cls.JobDataXmlFileType.JobData3Temp_xml).ResultIsEverythingOk)
 
         ' A folder that does not exist: write and move report it, read gives Nothing.
         Dim missing = Path.Combine(jobDir, "missing")
@@ -133,8 +142,14 @@ Public Class ObjectNamesAndPackagesTests
         Assert.Equal(id.ToString, ObjectDataUniqueIdentifier_cls.FromObjectData(New ObjectData_cls With {.Objects_tbl_ID = id, .ObjectCliName = "@DB/P-1/A"}).ObjectPuid)
         Assert.Equal("@DB/P-1/A", ObjectDataUniqueIdentifier_cls.FromObjectData(New ObjectData_cls With {.ObjectCliName = "@DB/P-1/A"}).ObjectPuid)
 
-        ' An Item that is not there.
+        ' An Item that is not there, and one whose master dataset is there.
         Assert.False(package.ObjectDataTryGet(ObjectDataUniqueIdentifier_cls.FromObjectData(NewObject("puid9", "@DB/P-900/A", "I", "")), found))
+        Dim master = NewObject("puidDS2", "@DB/P-200/A/master/P-200_A", "DS", "")
+        Assert.True(package.AddObjectTry(master))
+        Assert.True(package.ObjectDataTryGet(ObjectDataUniqueIdentifier_cls.FromObjectData(NewObject("puid2", "@DB/P-200/A", "I", "")), found))
+        Assert.Same(master, found)
+        ' The same puid under another name is another object.
+        Assert.True(package.AddObjectTry(NewObject("puidDS2", "@DB/P-200/B/master/P-200_B", "DS", "")))
         Dim itemKey As New ObjectDataUniqueIdentifier_cls With {.ObjectClass = ObjectClass_enum.I, .CLIName = ObjectCliName_cls.Parse("@DB/W-300/B")}
         Assert.False(package.ObjectDataTryGet(itemKey, found))
         ' A record with no puid, table id or CLI name: its key gets an empty name.

@@ -121,6 +121,8 @@ Public Class SapPlmTests
         Assert.Equal("K1", checkOut("K1").ObjectData.ObjectPuid)
         Assert.Equal(2, checkOut("K1").ObjectMessage.MessageList.Count)
         Assert.Null(checkOut("K2").ObjectData)
+        ' Object ids and SAP keys as paths: the same server and the same key, whatever the plant.
+        Assert.True(DSCData_cls.ObjectPuid_SAP_Key_map("/VALSALOR/0001/K2", "/VALSALOR/0002/K2"))
         Assert.Equal("not found", checkOut("K9").ObjectMessage.MessageList.Single.Message)
 
         Dim checkIn = reply.CheckInInfoDict(New List(Of String) From {"K1", "K2"})
