@@ -47,7 +47,7 @@ Public Class JobManagerMailConfigsEditor_cls
         Dim val As String
         ' Closing without a pick leaves SelectedItem empty, so the current value is kept.
         If listBox.SelectedItem Is Nothing Then
-            val = value.ToString()
+            val = CStr(value)
         Else
             val = listBox.SelectedItem.ToString()
         End If

@@ -44,7 +44,7 @@ Public Class JobServerActivControl_InactivIfFileExistsEditor
             If Not File.Exists(InativFileFn) AndAlso
                 MsgBox("Do you want to generate the file " & vbCrLf & InativFileFn & " ?", MsgBoxStyle.OkCancel,
                        "Inactiv if File Exists - generate File?") = MsgBoxResult.Ok Then
-                ' Write errors, for example a missing folder, are swallowed. The file then still
+                ' Write errors, for example a missing folder, are shown. The file then still
                 ' does not exist, so no editor is launched.
                 Try
                     Dim sb As New StringBuilder
@@ -52,7 +52,7 @@ Public Class JobServerActivControl_InactivIfFileExistsEditor
                     sb.AppendLine("If this file Exits, NO new job will be executed and No Task Sheduler scipt will be executed!")
                     File.WriteAllText(InativFileFn, sb.ToString)
                 Catch ex As Exception
-
+                    MsgBox("The file could not be generated:" & vbCrLf & ex.Message, MsgBoxStyle.OkOnly, "JSAC - Inactiv if File Exists")
                 End Try
             End If
 

@@ -4,8 +4,8 @@ Imports System.Windows.Forms.Design
 Imports VALSALOR.Tools
 
 ''' <summary>
-''' Drop-down editor. objectTypeSelection and CurrentSiteIdGetter must be set beforehand, and value
-''' must not be Nothing because ToString is called on it.
+''' Drop-down editor. objectTypeSelection and CurrentSiteIdGetter must be set beforehand. A value
+''' that is Nothing is shown as empty text.
 ''' </summary>
 Public Class ObjectTypeSelectionEditor_cls
     Inherits UITypeEditor
@@ -25,7 +25,7 @@ Public Class ObjectTypeSelectionEditor_cls
         ' The site getter is set before loading so the list holds the types of the current site.
         objectTypeSelection.SiteIdGetter_Set(CurrentSiteIdGetter)
         objectTypeSelection.LoadOrUpdateObjectTypesForCurrentSite()
-        _editorService.DropDownControl(objectTypeSelection.GridDisplayComponent_Get(value.ToString))
+        _editorService.DropDownControl(objectTypeSelection.GridDisplayComponent_Get(Convert.ToString(value)))
         ' DropDownControl blocks until the drop-down closes, so this reads the final selection.
         Return objectTypeSelection.ComponentText_Get()
 

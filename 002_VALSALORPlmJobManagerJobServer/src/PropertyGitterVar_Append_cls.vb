@@ -51,11 +51,14 @@ Public Class PropertyGitterVar_Append_cls
                 Next
 
                 _editorService.DropDownControl(ListBoxControl)
-                If ListBoxControl.SelectedItem Is Nothing Then
+                Dim picked As Object = ListBoxControl.SelectedItem
+                ListBoxControl.Dispose()
+                ' The preselected token, still selected when the drop-down closes, is no pick.
+                If picked Is Nothing OrElse picked.Equals(value) Then
                     Return value
                 Else
                     ' The token is appended, not replaced: "A_" plus "#Name#" gives "A_#Name#".
-                    Return value + ListBoxControl.SelectedItem
+                    Return value + picked
                 End If
 
             Catch ex As Exception

@@ -196,9 +196,9 @@ Public Class SiteGroupNamesList_Editor_cls : Inherits UITypeEditor
         EditorService.DropDownControl(ListBox)
 
         Dim returnString As String
-        ' Closing without a pick keeps the current value, which must not be Nothing here.
+        ' Closing without a pick keeps the current value, also when it is Nothing.
         If ListBox.SelectedItem Is Nothing Then
-            returnString = value.ToString()
+            returnString = CStr(value)
         Else
             returnString = ListBox.SelectedItem.ToString()
         End If

@@ -164,6 +164,10 @@ Public Class ProcessGroupSettings
            ProcessGroup_FindByProcStateCol(ProcStateCol2_p).ProcStateCol Is Nothing Then
             Return result
         End If
+        ' The same column twice, also in other letter case, is one group, which keeps its column.
+        If ProcessGroup_FindByProcStateCol(ProcStateCol1_p) Is ProcessGroup_FindByProcStateCol(ProcStateCol2_p) Then
+            Return True
+        End If
 
 
         ' The three steps must run in this order through the temporary name. Renaming group 1

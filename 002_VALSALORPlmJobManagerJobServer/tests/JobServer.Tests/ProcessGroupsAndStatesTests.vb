@@ -66,6 +66,10 @@ Public Class ProcessGroupsAndStatesTests
         Assert.False(settings.ProcessGroupSwap("ProcStateCol03", "ProcStateCol99"))
         Assert.Equal("GMc", settings.ProcessGroup03.Name)
         Assert.Null(settings.ProcessGroup_FindByProcStateCol("ProcStateCol03tmp"))
+        ' One column named twice, in other letter case: the group keeps it.
+        Dim group05 = settings.ProcessGroup05
+        Assert.True(settings.ProcessGroupSwap("ProcStateCol05", "procstatecol05"))
+        Assert.Same(group05, settings.ProcessGroup05)
 
         ' The summary lines the property grid shows for a group and its nested settings.
         Dim groupProp = TypeDescriptor.GetProperties(settings)("ProcessGroupMc")

@@ -339,6 +339,9 @@ Public Class PropertyGridEditorsTests
         Assert.Equal("tc11", picker.LoadedFor)
         Assert.Same(picker.Box, shown)
         Assert.Equal("UGMASTER,CATPART", edited)
+        ' A value never set opens the picker with nothing checked.
+        site.Pick = Nothing
+        Assert.Equal("", New ObjectTypeSelectionEditor_cls().EditValue(site, site, Nothing))
     End Sub
 
     <Fact>
@@ -355,6 +358,8 @@ Public Class PropertyGridEditorsTests
             Assert.Equal(tokens, appended.Shown)
             Assert.Equal("-id #VolumePath#", appended.Value)
             Assert.Equal("-id ", DropDownPick(append, New OpenFileRule, "-id ", Nothing).Value)
+            ' The token the value is, preselected, is not appended again when the user picks nothing.
+            Assert.Equal("#VolumePath#", DropDownPick(append, New OpenFileRule, "#VolumePath#", Nothing).Value)
 
             ' No type given: no drop-down, the text stays.
             PropertyGitterVar_Selector_cls.ObjectType = Nothing
@@ -375,6 +380,7 @@ Public Class PropertyGridEditorsTests
         Assert.Equal({"smtp-main", "smtp-backup"}, picked.Shown)
         Assert.Equal("smtp-backup", picked.Value)
         Assert.Equal("smtp-main", DropDownPick(editor, Nothing, "smtp-main", Nothing).Value)
+        Assert.Null(DropDownPick(editor, Nothing, Nothing, Nothing).Value)
         ' A grid without the editor service gets the value back unchanged.
         Assert.Equal("smtp-main", editor.EditValue(Nothing, New ServiceContainer, "smtp-main"))
     End Sub
@@ -417,6 +423,7 @@ Public Class PropertyGridEditorsTests
         Dim named = DropDownPick(New SiteGroupNamesList_Editor_cls, group, "Test", "Prod")
         Assert.Equal({"Dev", "Test", "Acc", "Prod"}, named.Shown)
         Assert.Equal("Prod", named.Value)
+        Assert.Null(DropDownPick(New SiteGroupNamesList_Editor_cls, New SiteGroupDef_cls, Nothing, Nothing).Value)
         Assert.Equal("Test", New SiteGroupNamesList_Editor_cls().EditValue(Nothing, New ServiceContainer, "Test"))
 
         Dim sitesBefore = SiteGroupsDef_cls.CurrentSitesInJobManager
