@@ -65,13 +65,13 @@ Public Class CustomVariable_cls
     End Function
 
     ''' <summary>
-    ''' Returns Input_p unchanged unless it contains the marker name; otherwise every occurrence of
-    ''' it is replaced. Gitter variables are resolved before the replacing rules run, so the rules
-    ''' work on the filled-in object values.
+    ''' Returns Input_p unchanged unless the variable has a name and Input_p contains it; otherwise
+    ''' every occurrence of it is replaced. Gitter variables are resolved before the replacing
+    ''' rules run, so the rules work on the filled-in object values.
     ''' </summary>
     Public Function CustomVarReplace(Input_p As String, Object_p As Object) As Object
         Dim Result As String = Input_p
-        If Input_p.Contains(Name) Then
+        If Name <> "" AndAlso Input_p.Contains(Name) Then
             Dim NewInput As String = Input
             'run gitter variablenersetzung
             NewInput = OpenFileRule.GitterVarReplace(NewInput, Object_p)

@@ -74,6 +74,8 @@ Public Class JobControlRule_cls
         SelObjectsBy_SQLScript_PPNE = ""
         SelObjectsBy_ObjectLastModDateBefor = #1/1/1900#
         SelObjectsBy_ObjectLastModDateAfter = #1/1/1900#
+        SelObjectsBy_MaxApLevels = 0
+        SelObjectsBy_MinApLevels = 0
         JobResourcePoints = 0
         SelObjectsBy_FsHitCount_YN = False
         JobResult_ProcStateValueRule = ""

@@ -248,10 +248,10 @@ Public Class ReplacingRule_cls
         ' A type with no Case here returns the input unchanged.
         Select Case [Type]
             Case ReplacingRuleType.String_Replace
-                ' String.Replace is ordinal and case-sensitive. It throws on an empty or
-                ' Nothing Search, and Search defaults to "". A Nothing Replace removes each
-                ' match.
-                sReturn = sReturn.Replace(Search, Replace)
+                ' String.Replace is ordinal and case-sensitive. An empty or Nothing Search, on
+                ' which it throws, leaves the input unchanged; Search defaults to "". A Nothing
+                ' Replace removes each match.
+                If Search <> "" Then sReturn = sReturn.Replace(Search, Replace)
             Case ReplacingRuleType.RegEx_Replace
                 ' Runs without options, so matching is case-sensitive, and an invalid pattern
                 ' throws ArgumentException. An empty Search matches at every position: "ab"

@@ -16,15 +16,17 @@ Public Class UserSettings
     ''' <param name="dataFile">The file to use for data storage.</param>
     Public Shared Sub Initialize(ByVal dataFile As String)
         ' The path is stored before the read so SaveValues writes back to this same file even when
-        ' it does not exist yet or could not be read.
+        ' it does not exist yet.
         DataFileDPNE = dataFile
         ' A missing, unreadable or malformed file is ignored here, so startup never fails on it
-        ' and the settings simply start empty.
+        ' and the settings simply start empty. A file that exists but could not be read is not
+        ' written back, so a save cannot overwrite the settings stored in it.
         Try
             If System.IO.File.Exists(dataFile) = True Then
                 Values = JF_Tools.ObjectFromXml(Of SettingsDictionary)(System.IO.File.ReadAllText(dataFile))
             End If
         Catch ex As Exception
+            DataFileDPNE = Nothing
         End Try
         ' Values is still Nothing when the file was absent or deserialization failed; the empty
         ' dictionary lets EnsureInitialization pass from now on.

@@ -323,12 +323,13 @@ Namespace ObjectFiltering
             End Set
         End Property
         ''' <summary>
-        ''' This value is only ordered against Rank2To when Rank2To is read. Reading this property
-        ''' alone returns what was stored, even if it is smaller than Rank2To.
+        ''' Reading this property reads Rank2To first, which orders the two stored values, so both
+        ''' ranks read the same in any order, as in XML serialization and GetClone.
         ''' </summary>
         <ToStringSettingsAttribute("O.RevRule.Rank from:0..-n")>
         Public Property ObjectData_RevRuleRank1From As Int32?
             Get
+                Dim rank2To = ObjectData_RevRuleRank2To
                 Return GetValue(Of Int32?)("ObjectData_RevRuleRank1From")
             End Get
             Set(value As Int32?)
@@ -343,12 +344,12 @@ Namespace ObjectFiltering
                 ' values when they are out of order, so this getter can change state. For example,
                 ' From=-3 and To=0 become From=0 and To=-3 after the read. If either value is
                 ' Nothing, nothing is swapped and both are returned as stored.
-                If ObjectData_RevRuleRank1From.HasValue And GetValue(Of Int32?)("ObjectData_RevRuleRank2To").HasValue Then
-                    If ObjectData_RevRuleRank1From < GetValue(Of Int32?)("ObjectData_RevRuleRank2To") Then
+                If GetValue(Of Int32?)("ObjectData_RevRuleRank1From").HasValue And GetValue(Of Int32?)("ObjectData_RevRuleRank2To").HasValue Then
+                    If GetValue(Of Int32?)("ObjectData_RevRuleRank1From") < GetValue(Of Int32?)("ObjectData_RevRuleRank2To") Then
                         ' Both values are copied into locals first because the next line
                         ' overwrites To. The swap assigns through the property setters, so it goes
                         ' through SetValue like any other change.
-                        Dim rank1From = ObjectData_RevRuleRank1From.Value, rank2To = GetValue(Of Int32?)("ObjectData_RevRuleRank2To").Value
+                        Dim rank1From = GetValue(Of Int32?)("ObjectData_RevRuleRank1From").Value, rank2To = GetValue(Of Int32?)("ObjectData_RevRuleRank2To").Value
                         Me.ObjectData_RevRuleRank2To = rank1From
                         ObjectData_RevRuleRank1From = rank2To
                     End If

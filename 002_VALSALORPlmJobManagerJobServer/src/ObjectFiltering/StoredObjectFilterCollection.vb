@@ -110,19 +110,20 @@ Public Class StoredObjectFilterCollection
     End Property
 
     Private Function GetFilterCollection() As List(Of ObjectFilterStore)
-        ' The list is built once, on first access, so preset files added or changed later are not
-        ' picked up.
+        ' The list is built once, on the first access that loads both folders, so preset files
+        ' added or changed later are not picked up.
         If objectFilterStoreList Is Nothing Then
-            objectFilterStoreList = New List(Of ObjectFilterStore)
-            objectFilterStoreList.AddRange(LoadFilterStores(customerDefaultDP, customerDefaultFilemask,
+            Dim storeList As New List(Of ObjectFilterStore)
+            storeList.AddRange(LoadFilterStores(customerDefaultDP, customerDefaultFilemask,
                                                             toStringFormatFunc:=Function(filterStore_p) filterStore_p.RestoredFromN))
             ' This Nothing entry is both the "no filter" choice and the divider between the two
             ' groups, so consumers of the list must handle a null item.
-            objectFilterStoreList.Add(Nothing) ' we need an None-Filter
-            objectFilterStoreList.AddRange(LoadFilterStores(ringbufferDP, ringbufferFilemask,
+            storeList.Add(Nothing) ' we need an None-Filter
+            storeList.AddRange(LoadFilterStores(ringbufferDP, ringbufferFilemask,
                                                             toStringFormatFunc:=Function(filterStore_p) String.Format("Recent {0:00}: {1}",
                                                                                                                       filterStore_p.IndexNumber,
                                                                                                                       filterStore_p.Overview)))
+            objectFilterStoreList = storeList
         End If
         Return objectFilterStoreList
     End Function

@@ -83,7 +83,7 @@ Friend Class SubActionSettingsFactory_cls_NO_LONGER_USED
 
       ' Lookup order: the action's own type first, then CLAGlobal.
       pInfo = typeSample.GetProperty(param.ParameterName)
-      If (pInfo Is Nothing) Then pInfo = typeGlobal.GetProperty(param.ParameterName)
+      If (pInfo Is Nothing) Then pInfo = typeGlobal?.GetProperty(param.ParameterName)
 
       Dim attribute1 As VALSALOR.Tools.CLA.Tools.ParamAttribute =
         pInfo?.GetCustomAttribute(GetType(VALSALOR.Tools.CLA.Tools.ParamAttribute))
@@ -163,7 +163,7 @@ Friend Class SubActionSettingsFactory_cls_NO_LONGER_USED
         Dim pInfo As Reflection.PropertyInfo = Nothing
 
         pInfo = typeSample.GetProperty(paramInfo.ParameterName)
-        If (pInfo Is Nothing) Then pInfo = typeGlobal.GetProperty(paramInfo.ParameterName)
+        If (pInfo Is Nothing) Then pInfo = typeGlobal?.GetProperty(paramInfo.ParameterName)
 
         Dim attribute1 As VALSALOR.Tools.CLA.Tools.ParamAttribute =
           pInfo?.GetCustomAttribute(GetType(VALSALOR.Tools.CLA.Tools.ParamAttribute))
@@ -294,7 +294,7 @@ Friend Class SubActionSettingsFactory_cls_NO_LONGER_USED
     If (actionName_p Is Nothing) Then Return Nothing
 
     Dim typeSample = (From claType In CLArgTypesTypesStaticGet(SubActionSettings_cls.BinPublic_ClientServer_DP)
-                      Where claType.Namespace.EndsWith(actionName_p)).First
+                      Where claType.Namespace.EndsWith(actionName_p)).FirstOrDefault
 
     If (typeSample Is Nothing) Then Return Nothing
 

@@ -33,6 +33,8 @@ Public Class ObjectFilterTests
         Assert.Equal("4711" & vbCrLf & "4712", filter.ObjectSelection)
         Assert.Equal(-3, filter.ObjectData_RevRuleRank2To)
         Assert.Equal(0, filter.ObjectData_RevRuleRank1From)
+        Dim unread = New ObjectFilterConditions With {.ObjectData_RevRuleRank1From = -3, .ObjectData_RevRuleRank2To = 0}.GetClone()
+        Assert.Equal(New Integer?() {0, -3}, {unread.ObjectData_RevRuleRank1From, unread.ObjectData_RevRuleRank2To})
 
         Dim clone = filter.GetClone()
         filter.ObjectDs_Ver.Range1From = 9

@@ -125,11 +125,13 @@ Public Class ProcessGroupsAndStatesTests
         Assert.True(ext.JobObjectSelectUseObjectUgMasterTypeInOrderBy)
         Assert.Empty(ext.JobAddSiteDefOfSiteId)
 
-        ' A reset starts the rule over with a fresh extended config and no column.
+        ' A reset starts the rule over with a fresh extended config, no column and no filters.
+        rule.SelObjectsBy_MinApLevels = 1 : rule.SelObjectsBy_MaxApLevels = 3
         rule.ResetToDefaultVaule()
         Assert.NotSame(ext, rule.ExtendedConfig1_Obj)
         Assert.Equal("", rule.ProcStateCol)
         Assert.Equal(ObjectClass_enum.unknown, rule.SelObjectsBy_ObjectClass_enum)
+        Assert.Equal({0, 0}, {rule.SelObjectsBy_MinApLevels, rule.SelObjectsBy_MaxApLevels})
     End Sub
 
     <Fact>

@@ -65,6 +65,12 @@ Public Class TextSubstitutionTests
         variables.Variables.Add(ItemRevVariable())
         Assert.Equal("Item 4711 Rev A (4711)", variables.CustomVarReplace("#Title#", New ObjectRow))
         Assert.Equal("no variables", variables.CustomVarReplace("no variables", New ObjectRow))
+
+        ' A variable or a String_Replace rule just added in the editor, still without a name or
+        ' search text, changes nothing.
+        variables.Variables.Add(New CustomVariable_cls)
+        variables.Variables(1).ReplacingRules.Rules.Add(New ReplacingRule_cls)
+        Assert.Equal("Item 4711 Rev A (4711)", variables.CustomVarReplace("#Title#", New ObjectRow))
     End Sub
 
 End Class

@@ -52,6 +52,14 @@ Public Class UserAccessAndSettingsTests
         Assert.True(UserSettings.GetValueBool("ShowAll"))
         Assert.Equal(lastRun, UserSettings.GetValueDate("LastRun"))
         Assert.Equal(7, UserSettings.GetValueInt("LastFilter", 7))
+
+        ' A file caught half written is not overwritten by the next save.
+        Dim halfWritten = File.ReadAllText(file_DPNE).Substring(0, 80)
+        File.WriteAllText(file_DPNE, halfWritten)
+        UserSettings.Initialize(file_DPNE)
+        UserSettings.SetValue("TopN", 300)
+        Threading.Thread.Sleep(2500)
+        Assert.Equal(halfWritten, File.ReadAllText(file_DPNE))
     End Sub
 
 End Class
