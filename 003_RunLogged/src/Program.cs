@@ -37,13 +37,13 @@ namespace RunLogged {
 
         private static string ParseFirstArgumentReturnRemainingArguments(string arguments_p, out string firstArgument_pr) {
             firstArgument_pr = null;
-            char[] str = arguments_p.Trim().ToCharArray();
+            char[] chars = arguments_p.Trim().ToCharArray();
             StringBuilder result = new StringBuilder();
             StringBuilder remainder = new StringBuilder();
 
             ParsePart parsePart = ParsePart.FirstArgument;
-            bool quoted = str[0] == '"';
-            foreach (char c in str) {
+            bool quoted = chars[0] == '"';
+            foreach (char c in chars) {
                 switch (parsePart) {
                     case ParsePart.FirstArgument:
                         if (result.Length > 0 && quoted) {

@@ -16,9 +16,6 @@ namespace RunLogged {
                     Console.WriteLine($"!--- RunLogged.exe Start........: {DateTime.Now} -------------------------!");
                     Console.WriteLine($"Executable......................: {toRunExecutable_p}");
                     Console.WriteLine($"LogTo File......................: {logFileInfo_p.FullName}");
-                    if (toRunOutputHeader == null) {
-                        toRunOutputHeader = "";
-                    }
 
                     Console.ForegroundColor = ConsoleColor.White;
                     Console.BackgroundColor = ConsoleColor.DarkMagenta;
@@ -47,7 +44,7 @@ namespace RunLogged {
                     toRunExit = proc.ExitCode;
                     Console.ForegroundColor = ConsoleColor.White;
                     Console.BackgroundColor = ConsoleColor.DarkMagenta;
-                    Console.WriteLine(toRunOutputFooter ?? "");
+                    Console.WriteLine(toRunOutputFooter);
                     Console.ResetColor();
 
                     Console.ForegroundColor = ConsoleColor.Magenta;
@@ -64,7 +61,7 @@ namespace RunLogged {
         private static void OutputStreamBuffer(string newOutput, StreamWriter fileStream) {
             if (!string.IsNullOrEmpty(newOutput)) {
                 lock (fileStream) {
-                    Console.WriteLine(newOutput ?? "");
+                    Console.WriteLine(newOutput);
                     fileStream.WriteLine(newOutput);
                 }
             }
