@@ -280,12 +280,12 @@ Namespace ClientCommunication
                         isEqual = False
                     Else
 
-                        Dim Compare_panel As MinMaxAvg_cls = DirectCast(obj, MinMaxAvg_cls)
-                        If Not ObjectsAreEqual(Minimum, Compare_panel.Minimum) Then
+                        Dim Compare_obj As MinMaxAvg_cls = DirectCast(obj, MinMaxAvg_cls)
+                        If Not ObjectsAreEqual(Minimum, Compare_obj.Minimum) Then
                             isEqual = False
-                        ElseIf Not ObjectsAreEqual(Maximum, Compare_panel.Maximum) Then
+                        ElseIf Not ObjectsAreEqual(Maximum, Compare_obj.Maximum) Then
                             isEqual = False
-                        ElseIf Not ObjectsAreEqual(Average, Compare_panel.Average) Then
+                        ElseIf Not ObjectsAreEqual(Average, Compare_obj.Average) Then
                             isEqual = False
                         Else
                             isEqual = True
@@ -345,10 +345,10 @@ Namespace ClientCommunication
                     isEqual = False
                 Else
 
-                    Dim Compare_panel As SystemLoad_cls = DirectCast(obj, SystemLoad_cls)
-                    If Not ObjectsAreEqual(CPU, Compare_panel.CPU) Then
+                    Dim Compare_obj As SystemLoad_cls = DirectCast(obj, SystemLoad_cls)
+                    If Not ObjectsAreEqual(CPU, Compare_obj.CPU) Then
                         isEqual = False
-                    ElseIf Not ObjectsAreEqual(FreeRamMB, Compare_panel.FreeRamMB) Then
+                    ElseIf Not ObjectsAreEqual(FreeRamMB, Compare_obj.FreeRamMB) Then
                         isEqual = False
                     Else
                         isEqual = True
@@ -497,32 +497,32 @@ Namespace ClientCommunication
                 isEqual = False
             Else
 
-                Dim Compare_panel As HostInfo_cls = DirectCast(obj, HostInfo_cls)
-                If Not ObjectsAreEqual(HostName_lp, Compare_panel.HostName_lp) Then
+                Dim Compare_obj As HostInfo_cls = DirectCast(obj, HostInfo_cls)
+                If Not ObjectsAreEqual(HostName_lp, Compare_obj.HostName_lp) Then
                     isEqual = False
-                ElseIf Not ObjectsAreEqual(JobClientMode_lp, Compare_panel.JobClientMode_lp) Then
+                ElseIf Not ObjectsAreEqual(JobClientMode_lp, Compare_obj.JobClientMode_lp) Then
                     isEqual = False
-                ElseIf Not ObjectsAreEqual(DateTimeLocal_lp, Compare_panel.DateTimeLocal_lp) Then
+                ElseIf Not ObjectsAreEqual(DateTimeLocal_lp, Compare_obj.DateTimeLocal_lp) Then
                     isEqual = False
-                ElseIf Not ObjectsAreEqual(DateTimeUTC_lp, Compare_panel.DateTimeUTC_lp) Then
+                ElseIf Not ObjectsAreEqual(DateTimeUTC_lp, Compare_obj.DateTimeUTC_lp) Then
                     isEqual = False
-                ElseIf Not ObjectsAreEqual(JobClientInstanceNumber_lp, Compare_panel.JobClientInstanceNumber_lp) Then
+                ElseIf Not ObjectsAreEqual(JobClientInstanceNumber_lp, Compare_obj.JobClientInstanceNumber_lp) Then
                     isEqual = False
-                ElseIf Not ObjectsAreEqual(ExecutingJobsCurrent_lp, Compare_panel.ExecutingJobsCurrent_lp) Then
+                ElseIf Not ObjectsAreEqual(ExecutingJobsCurrent_lp, Compare_obj.ExecutingJobsCurrent_lp) Then
                     isEqual = False
-                ElseIf Not ObjectsAreEqual(CpuCoreCountAll, Compare_panel.CpuCoreCountAll_lp) Then
+                ElseIf Not ObjectsAreEqual(CpuCoreCountAll, Compare_obj.CpuCoreCountAll_lp) Then
                     isEqual = False
-                ElseIf Not ObjectsAreEqual(SystemLoadTotalLast10Seconds_lp, Compare_panel.SystemLoadTotalLast10Seconds_lp) Then
+                ElseIf Not ObjectsAreEqual(SystemLoadTotalLast10Seconds_lp, Compare_obj.SystemLoadTotalLast10Seconds_lp) Then
                     isEqual = False
-                ElseIf Not ObjectsAreEqual(SystemLoadTotalLast60Seconds_lp, Compare_panel.SystemLoadTotalLast60Seconds_lp) Then
+                ElseIf Not ObjectsAreEqual(SystemLoadTotalLast60Seconds_lp, Compare_obj.SystemLoadTotalLast60Seconds_lp) Then
                     isEqual = False
-                ElseIf Not ObjectsAreEqual(SystemLoadTotalLast5Minutes_lp, Compare_panel.SystemLoadTotalLast5Minutes_lp) Then
+                ElseIf Not ObjectsAreEqual(SystemLoadTotalLast5Minutes_lp, Compare_obj.SystemLoadTotalLast5Minutes_lp) Then
                     isEqual = False
-                ElseIf Not ObjectsAreEqual(SystemLoadTotalLast10Minutes_lp, Compare_panel.SystemLoadTotalLast10Minutes_lp) Then
+                ElseIf Not ObjectsAreEqual(SystemLoadTotalLast10Minutes_lp, Compare_obj.SystemLoadTotalLast10Minutes_lp) Then
                     isEqual = False
-                ElseIf Not ObjectsAreEqual(SystemLoadTotalLast15Minutes_lp, Compare_panel.SystemLoadTotalLast15Minutes_lp) Then
+                ElseIf Not ObjectsAreEqual(SystemLoadTotalLast15Minutes_lp, Compare_obj.SystemLoadTotalLast15Minutes_lp) Then
                     isEqual = False
-                ElseIf Not ObjectsAreEqual(JobClientRuntimeDuration, Compare_panel.JobClientRuntimeDuration) Then
+                ElseIf Not ObjectsAreEqual(JobClientRuntimeDuration, Compare_obj.JobClientRuntimeDuration) Then
                     isEqual = False
                 Else
                     isEqual = True
