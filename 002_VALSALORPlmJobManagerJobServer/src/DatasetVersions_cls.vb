@@ -33,8 +33,7 @@ Public Class DatasetVersions_cls
     Dim lastDsVer = (From dsVer As DatasetVersion_cls In DatasetVersions Where dsVer.Sequence > 0 Order By dsVer.Sequence Descending)
     If lastDsVer IsNot Nothing AndAlso lastDsVer.Count >= 2 Then
       ' Index 1 is the second-newest entry. For Sequences 5, 3 and 8 this returns 5.
-      Dim myDsVer = lastDsVer(1)  'pos 2.
-      Return myDsVer
+      Return lastDsVer(1)  'pos 2.
     Else
       Return Nothing
     End If
@@ -48,8 +47,7 @@ Public Class DatasetVersions_cls
     Dim lastDsVer = (From dsVer As DatasetVersion_cls In DatasetVersions Where dsVer.Sequence > 0 Order By dsVer.Sequence Descending)
     If lastDsVer IsNot Nothing AndAlso lastDsVer.Count >= lastVersionNumber_p Then
       ' For Sequences 5, 3 and 8 with N = 3, index 2 gives Sequence 3.
-      Dim myDsVer = lastDsVer(lastVersionNumber_p - 1)  'pos N.
-      Return myDsVer
+      Return lastDsVer(lastVersionNumber_p - 1)  'pos N.
     Else
       Return Nothing
     End If
