@@ -309,9 +309,9 @@ Public Class ObjectDataSet_cls
                 ' Linear scan over all keys. With several matches, the dictionary's enumeration
                 ' order decides which record is returned. StartsWith here is case-sensitive,
                 ' unlike the Select Case matching above.
-                For Each encuniqueIdentifier As ObjectDataUniqueIdentifier_cls In Keys
-                    If encuniqueIdentifier.CLIName IsNot Nothing AndAlso encuniqueIdentifier.CLIName.ToString.StartsWith(clinameForMasterSearch_l) Then
-                        objectData_l = Me.Item(encuniqueIdentifier)
+                For Each keyIdentifier As ObjectDataUniqueIdentifier_cls In Keys
+                    If keyIdentifier.CLIName IsNot Nothing AndAlso keyIdentifier.CLIName.ToString.StartsWith(clinameForMasterSearch_l) Then
+                        objectData_l = Me.Item(keyIdentifier)
                         Exit For
                     End If
                 Next

@@ -27,17 +27,17 @@ Public Class GenericScriptEditor
 
         ' A missing or foreign value is replaced by an empty definition, so the form always gets
         ' an object to edit.
-        Dim GenericScript_Def = TryCast(value, GenericScript_Def)
-        If GenericScript_Def Is Nothing Then
-            GenericScript_Def = New GenericScript_Def
+        Dim scriptDef = TryCast(value, GenericScript_Def)
+        If scriptDef Is Nothing Then
+            scriptDef = New GenericScript_Def
         End If
         If editorService IsNot Nothing Then
 
-            Using frm = EditForm_Get_Delegate.Invoke(GenericScript_Def)
+            Using frm = EditForm_Get_Delegate.Invoke(scriptDef)
                 editorService.ShowDialog(frm)
                 ' The same instance the form edited is returned, so changes made in the dialog
                 ' reach the grid.
-                value = GenericScript_Def
+                value = scriptDef
                 SaveProperties_Delegate?.Invoke()
             End Using
         End If
