@@ -105,7 +105,7 @@ Public Class Ir_cls
         Dim ResState As JF_Tools.ResState_Enum = JF_Tools.ResState_Enum.Err
         ' Splits at the last "/" only, so "A/B/C" gives Rev "C" and ItemName "A/B". A trailing
         ' slash, as in "A/", gives an empty Rev and ItemName "A". A Nothing argument throws.
-        Dim revs As String() = ItemNameRev_p.ToString.Split("/"c)
+        Dim revs As String() = ItemNameRev_p.Split("/"c)
         If revs.Length >= 2 Then
             Rev = revs(revs.Length - 1)
             Me.ItemName = ItemNameRev_p.Substring(0, ItemNameRev_p.Length - Rev.Length - 1)
@@ -321,17 +321,17 @@ Public Class TaskParameterPacket
     <System.Xml.Serialization.XmlArrayItem("EnvironVar", GetType(DictionaryEntry))>
     Public Property _xml_EnvironVars As DictionaryEntry()
         Get
-            Dim test As New List(Of DictionaryEntry)
+            Dim entries As New List(Of DictionaryEntry)
             For Each MyItem In EnvironVars
                 Dim MyDictEntry As New DictionaryEntry()
                 MyDictEntry.Key = MyItem.Key
                 MyDictEntry.Value = MyItem.Value
-                test.Add(MyDictEntry)
+                entries.Add(MyDictEntry)
             Next
             ' With an empty dictionary this declares arr(-1), a zero-length array, so an empty
             ' EnvironVars element is written.
-            Dim arr(test.Count - 1) As DictionaryEntry
-            test.CopyTo(arr)
+            Dim arr(entries.Count - 1) As DictionaryEntry
+            entries.CopyTo(arr)
             Return arr
         End Get
         Set(value As DictionaryEntry())
@@ -352,15 +352,10 @@ Public Class TaskParameterPacket
         ' Keys are upper-cased here and the dictionary uses the default case-sensitive comparer,
         ' so look them up upper-cased. Two names that differ only in case would make Add throw.
         EnvironVars = New Dictionary(Of String, String)
-        Dim dict = EnvironmentVariables.GetEnumerator
+        Dim enumerator = EnvironmentVariables.GetEnumerator
         Dim entry As DictionaryEntry
-        While dict.MoveNext
-            Dim item = dict.Current
-            If item Is Nothing Then
-                entry = New DictionaryEntry
-            Else
-                entry = CType(item, DictionaryEntry)
-            End If
+        While enumerator.MoveNext
+            entry = CType(enumerator.Current, DictionaryEntry)
             EnvironVars.Add(entry.Key.ToString.ToUpper, entry.Value.ToString)
         End While
     End Sub
@@ -483,7 +478,7 @@ Public Class ImportControlSettings_cls
         Get
             ' With the default values this gives "Type:Undefined // Methode:ImportUpdate //
             ' Cond:by.LastModDate // [begin->to:newest]".
-            Return $"Type:{Sites_ImportType.ToString}{" // Methode:"}{ImportMethode}{" // Cond:by."}{ImpUpdCond}{" // "}{SettingsInfoDateBegin}"
+            Return $"Type:{Sites_ImportType.ToString} // Methode:{ImportMethode} // Cond:by.{ImpUpdCond} // {SettingsInfoDateBegin}"
         End Get
     End Property
     Public Overrides Function ToString() As String
