@@ -432,7 +432,7 @@ Private Shared Debug_NLog As NLog.Logger = NLog.LogManager.GetCurrentClassLogger
           Catch ex As Exception
             ' An empty or unparsable date gets this fixed value instead of an exception: 693,595
             ' days of 864,000,000,000 ticks each.
-            SAP_DocExistsDataDict_St.Item(SAPKEY).CheckInDate = New DateTime(599266080000000000) ' 1-1-1900
+            SAP_DocExistsDataDict_St.Item(SAPKEY).CheckInDate = #1/1/1900# ' 1-1-1900
           End Try
         End If
       Next

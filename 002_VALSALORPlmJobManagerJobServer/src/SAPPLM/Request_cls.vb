@@ -384,19 +384,19 @@ Public Class Request_cls
 
         ' The whole input is lower-cased first, so the marker matches in any case and the status
         ' keys sent in the request are always lower case.
-        Dim StateFilter2 = IncludeExcludeStateAsString.ToLower.Split({"!NOT!".ToLower}, StringSplitOptions.None)
+        Dim StateFilterParts = IncludeExcludeStateAsString.ToLower.Split({"!NOT!".ToLower}, StringSplitOptions.None)
 
-        Dim StateFilter2Inc = StateFilter2(0).Split(";")
-        For Each item In StateFilter2Inc
+        Dim StateFilterInc = StateFilterParts(0).Split(";")
+        For Each item In StateFilterInc
             If item = "" Then Continue For
 
             If StateFilter.ContainsKey(item) = False Then
                 StateFilter.Add(item, "I")
             End If
         Next
-        If StateFilter2.Length > 1 Then
-            Dim StateFilter2Exc = StateFilter2(1).Split(";")
-            For Each item In StateFilter2Exc
+        If StateFilterParts.Length > 1 Then
+            Dim StateFilterExc = StateFilterParts(1).Split(";")
+            For Each item In StateFilterExc
                 If item = "" Then Continue For
 
                 If StateFilter.ContainsKey(item) = False Then
@@ -452,10 +452,10 @@ Public Class Request_cls
         dsc.TABLES.TABLE.Add(t)
 
         Dim r = New SAPDIS()
-        Dim a = New VALUE()
-        a.Text = sap_key
-        a.Idx = 0
-        r.VALUE.Add(a)
+        Dim value = New VALUE()
+        value.Text = sap_key
+        value.Idx = 0
+        r.VALUE.Add(value)
 
         t.ROWS.SAPDIS.Add(r)
         Return ObjectToXml(dsc)
