@@ -37,12 +37,12 @@ Public Class PropertyGitterVar_Append_cls
 
                 For Each PropertyItem As System.Reflection.PropertyInfo In PropertyGitterVar_Selector_cls.ObjectType.GetProperties
                     Try
-                        Dim Tmp As String = String.Format("#{0}#",
+                        Dim token As String = String.Format("#{0}#",
                                                           PropertyItem.Name)
-                        newSelectionIndex = ListBoxControl.Items.Add(Tmp)
+                        newSelectionIndex = ListBoxControl.Items.Add(token)
                         ' An item is preselected only when the whole value equals a token, e.g.
                         ' value "#Name#".
-                        If Tmp.Equals(value) Then
+                        If token.Equals(value) Then
                             ListBoxControl.SelectedIndex = newSelectionIndex
                         End If
                     Catch ex As Exception
