@@ -430,8 +430,7 @@ Private Shared Debug_NLog As NLog.Logger = NLog.LogManager.GetCurrentClassLogger
             ' second, each as two digits.
             SAP_DocExistsDataDict_St.Item(SAPKEY).CheckInDate = DateTime.ParseExact(CheckInDate, "yyyyMMddHHmmss", System.Globalization.DateTimeFormatInfo.InvariantInfo)
           Catch ex As Exception
-            ' An empty or unparsable date gets this fixed value instead of an exception: 693,595
-            ' days of 864,000,000,000 ticks each.
+            ' An empty or unparsable date gets this fixed value instead of an exception.
             SAP_DocExistsDataDict_St.Item(SAPKEY).CheckInDate = #1/1/1900# ' 1-1-1900
           End Try
         End If
