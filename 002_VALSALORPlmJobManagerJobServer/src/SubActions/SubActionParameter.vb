@@ -374,7 +374,7 @@ Namespace SubActions
 		''' Parses SubActionParameters from a &lt;Parameters&gt; XElement.
 		''' </summary>
 		Public Shared Function ParseFromXml(ByVal parametersElement As XElement) As SubActionParameters
-			Dim collectio As SubActionParameters = New SubActionParameters()
+			Dim collection As SubActionParameters = New SubActionParameters()
 
 			' Only direct children named Parameter are read. With none, the result is an empty
 			' collection.
@@ -387,10 +387,10 @@ Namespace SubActions
 				' The sort order counts 0, 1, 2 and so on in document order. A Parameter without a
 				' name, or with a duplicate name, throws, and no collection is returned.
 				sortOrder += 1
-				collectio.AddParameter(parameter)
+				collection.AddParameter(parameter)
 			Next
 
-			Return collectio
+			Return collection
 		End Function
 
 		''' <summary>

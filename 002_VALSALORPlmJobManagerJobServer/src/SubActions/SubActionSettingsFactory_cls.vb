@@ -17,16 +17,14 @@ Public Class SubActionSettingsFactory_cls
     ''' sorted by full namespace.
     ''' </summary>
     Public Shared Function GetActions(BinPublic_ClientServer_DP_p As String) As List(Of String)
-        Dim items = CLArgTypesTypesStaticGet(BinPublic_ClientServer_DP_p).OrderBy(Function(claType) claType.Namespace).Select(Function(claType) claType.Namespace.Split(".").Last).ToList()
-        Return items
+        Return CLArgTypesTypesStaticGet(BinPublic_ClientServer_DP_p).OrderBy(Function(claType) claType.Namespace).Select(Function(claType) claType.Namespace.Split(".").Last).ToList()
     End Function
     Public Shared Function GetSubactions(action As String, BinPublic_ClientServer_DP_p As String) As List(Of String)
         ' The first type whose namespace ends with the action name is used. First throws if none
         ' matches.
         Dim claType As System.Type = CLArgTypesTypesStaticGet(BinPublic_ClientServer_DP_p).Where(Function(obj) obj.Namespace.EndsWith(action)).First()
         ' Sub-action names are the member names of the enum taken by SubActionParameterNamesGet.
-        Dim items = [Enum].GetNames(SubActionEnumTypeGet(SubActionParameterNamesGetMethodGet(claType))).ToList()
-        Return items
+        Return [Enum].GetNames(SubActionEnumTypeGet(SubActionParameterNamesGetMethodGet(claType))).ToList()
     End Function
     ''' <summary>
     ''' Builds an object of a fresh runtime type with one String property per sub-action parameter.
@@ -41,13 +39,13 @@ Public Class SubActionSettingsFactory_cls
 
 
         'The Assembly Name
-        Dim aName As AssemblyName = New AssemblyName($"{actionName_p}.{subActionName_p}.Parameters")
+        Dim assemblyName As AssemblyName = New AssemblyName($"{actionName_p}.{subActionName_p}.Parameters")
 
         'A dynamic assembly get/build needs an AppDomain
         Dim domainCurrent As AppDomain = AppDomain.CurrentDomain
         ' Every call defines a new assembly. RunAndCollect lets the runtime unload it once nothing
         ' references the type.
-        Dim assemblyBuilder As AssemblyBuilder = domainCurrent.DefineDynamicAssembly(aName, AssemblyBuilderAccess.RunAndCollect)
+        Dim assemblyBuilder As AssemblyBuilder = domainCurrent.DefineDynamicAssembly(assemblyName, AssemblyBuilderAccess.RunAndCollect)
 
         'The TypeBuilder and ModuleBuilder
         '   a TypeBuilder is required to create the properties
@@ -87,20 +85,20 @@ Public Class SubActionSettingsFactory_cls
                     Dim attributeBuilder = New CustomAttributeBuilder(constructorInfo, New Object() {(infoTextFormated)})
                     myProperty.SetCustomAttribute(attributeBuilder)
                 End If
-                Dim edit = propertyInfo?.GetCustomAttribute(Of ComponentModel.EditorAttribute)
+                Dim editorAttr = propertyInfo?.GetCustomAttribute(Of ComponentModel.EditorAttribute)
 
 
-                If edit IsNot Nothing Then
+                If editorAttr IsNot Nothing Then
                     Try
 
 
                         ' If the full editor type name does not resolve, the name up to the first
                         ' comma is tried. Any failure here leaves the property without an editor.
-                        Dim editorBaseType = Type.GetType(edit.EditorBaseTypeName)
+                        Dim editorBaseType = Type.GetType(editorAttr.EditorBaseTypeName)
 
-                        Dim editorType = Type.GetType(edit.EditorTypeName)
+                        Dim editorType = Type.GetType(editorAttr.EditorTypeName)
                         If editorType Is Nothing Then
-                            editorType = Type.GetType(edit.EditorTypeName.Substring(0, edit.EditorTypeName.IndexOf(",")))
+                            editorType = Type.GetType(editorAttr.EditorTypeName.Substring(0, editorAttr.EditorTypeName.IndexOf(",")))
                         End If
 
                         Dim constructorInfo As ConstructorInfo = GetType(ComponentModel.EditorAttribute).GetConstructor({GetType(Type), GetType(Type)})
@@ -183,26 +181,26 @@ Public Class SubActionSettingsFactory_cls
     End Function
 
     Public Shared Function SubActionParameterNamesGetMethodExecute(methodInfo_obj_p As MethodInfo, subAction_p As String) As IEnumerable(Of ClaParamInfo_cls)
-        Dim enumTYpe = SubActionEnumTypeGet(methodInfo_obj_p)
-        If enumTYpe Is Nothing Then Return Nothing
-        Dim enumA = enumTYpe?.GetField(subAction_p)
-        If enumA Is Nothing Then Return Nothing
+        Dim enumType = SubActionEnumTypeGet(methodInfo_obj_p)
+        If enumType Is Nothing Then Return Nothing
+        Dim enumField = enumType?.GetField(subAction_p)
+        If enumField Is Nothing Then Return Nothing
         ' The enum must have Integer as underlying type, or this cast throws. It sits outside the
         ' Try.
-        Dim obj As Integer = DirectCast(enumA.GetValue(enumTYpe), Integer)
+        Dim enumValue As Integer = DirectCast(enumField.GetValue(enumType), Integer)
         Dim retList As New List(Of ClaParamInfo_cls)
         Try
             ' Rows come from a type in the byte-loaded assembly, so they are copied property by
             ' property by name. A row lacking any ClaParamInfo_cls property makes the whole result
             ' Nothing.
-            Dim list_obj = DirectCast(methodInfo_obj_p.Invoke(Nothing, {obj}), IEnumerable(Of Object))
-            For Each list_row In list_obj
-                Dim myClaParamInfoo_cls = New ClaParamInfo_cls
-                Dim claParamInfoAttributeInfos = GetType(ClaParamInfo_cls).GetProperties()
-                For Each claParamsPI In claParamInfoAttributeInfos
-                    GetType(ClaParamInfo_cls).GetProperty(claParamsPI.Name).SetValue(myClaParamInfoo_cls, list_row.GetType().GetProperty(claParamsPI.Name).GetValue(list_row))
+            Dim rows = DirectCast(methodInfo_obj_p.Invoke(Nothing, {enumValue}), IEnumerable(Of Object))
+            For Each row In rows
+                Dim paramInfo = New ClaParamInfo_cls
+                Dim claParamInfoProperties = GetType(ClaParamInfo_cls).GetProperties()
+                For Each claParamsPI In claParamInfoProperties
+                    GetType(ClaParamInfo_cls).GetProperty(claParamsPI.Name).SetValue(paramInfo, row.GetType().GetProperty(claParamsPI.Name).GetValue(row))
                 Next
-                retList.Add(myClaParamInfoo_cls)
+                retList.Add(paramInfo)
             Next
 
             Return (retList)
@@ -220,8 +218,7 @@ Public Class SubActionSettingsFactory_cls
     End Function
     Private Shared Function SubActionEnumTypeGet(subActionParameterNamesGet As MethodInfo) As Type
         ' The first parameter's type is the sub-action enum.
-        Dim type = subActionParameterNamesGet.GetParameters().First().ParameterType
-        Return type
+        Return subActionParameterNamesGet.GetParameters().First().ParameterType
     End Function
 
 
