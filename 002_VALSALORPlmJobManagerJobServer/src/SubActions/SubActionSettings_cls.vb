@@ -115,8 +115,7 @@ Namespace SubActions
       If SerializedParameters Is Nothing Then Return New Dictionary(Of String, String)
       ' The lazy name group splits at the first colon, so the line "Out:C:\a" gives name "Out" and
       ' value "C:\a". ToDictionary throws if a name appears twice.
-      Dim ParamDic As Dictionary(Of String, String) = Regex.Matches(SerializedParameters, "^(?<ParamName>.+?):(?<Value>.*?)\r?$", RegexOptions.Multiline).OfType(Of Match).ToDictionary(Of String, String)(Function(m) m.Groups("ParamName").Value, Function(m) m.Groups("Value").Value)
-      Return ParamDic
+      Return Regex.Matches(SerializedParameters, "^(?<ParamName>.+?):(?<Value>.*?)\r?$", RegexOptions.Multiline).OfType(Of Match).ToDictionary(Of String, String)(Function(m) m.Groups("ParamName").Value, Function(m) m.Groups("Value").Value)
     End Function
     Public Function ParamListOfStringGet() As List(Of String)
       Dim ParamList As New List(Of String)
@@ -147,7 +146,7 @@ Namespace SubActions
       ' folder. Returns "" if neither is found.
       If File.Exists(SettingsXmlFile_p) Then Return SettingsXmlFile_p
       If Not String.IsNullOrEmpty(JobRoot_DP_p) Then
-        Dim SettingsFile_NE As String = SettingsXmlFile_p
+        Dim SettingsFile_NE As String
         Dim SearchFolder_DP As String = Path.Combine(JobRoot_DP_p, SubActionSettingsDir_D)
         SettingsFile_NE = JF_ToolsFile.FileFindFirstFileInSubDir(SearchFolder_DP, SettingsXmlFile_p, FileIO.SearchOption.SearchAllSubDirectories)
         If Not String.IsNullOrEmpty(SettingsFile_NE) Then Return SettingsFile_NE
@@ -162,7 +161,7 @@ Namespace SubActions
 
     Public Function Clone() As Object Implements System.ICloneable.Clone
       Try
-        Dim RetVal As New SubActionSettings_cls
+        Dim RetVal As SubActionSettings_cls
         ' Refreshes SerializedParameters on this instance too, so the copy gets its own parameter
         ' object with the same values.
         SerializeParametersToString()
