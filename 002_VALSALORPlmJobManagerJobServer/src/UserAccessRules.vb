@@ -91,10 +91,8 @@ Public Class UserAccessRules
 
     Private Function GroupFilterGetByOSUserName() As String
         Dim OSRule = UserRuleGetByUserName(Environment.UserName, UserNameFromEnum.OS)
-        Dim returnGroups As String
         ' Leading and trailing separators are dropped, e.g. ";a;b;" gives "a;b".
-        returnGroups = OSRule.GroupFilterOS.Trim(";")
-        Return returnGroups
+        Return OSRule.GroupFilterOS.Trim(";")
     End Function
 
     Function GroupFilterGet() As String
@@ -102,9 +100,7 @@ Public Class UserAccessRules
         Dim TCgroups = "".Trim(";")
         ' TCgroups is always empty, so "a;b" joins to "a;b;" and the Trim returns the OS filter
         ' unchanged.
-        Dim returnGroups = String.Join(";", {OSgroups, TCgroups}).Trim(";")
-
-        Return returnGroups
+        Return String.Join(";", {OSgroups, TCgroups}).Trim(";")
     End Function
 
     ''' <summary>
@@ -148,13 +144,13 @@ Public Class UserAccessRulesEditor
 
     Public Overrides Function EditValue(ByVal context As System.ComponentModel.ITypeDescriptorContext, ByVal provider As System.IServiceProvider, ByVal value As Object) As Object
 
-        Dim valuest As New UserAccessRules
+        Dim result As New UserAccessRules
 
-        Dim valuecurr As UserAccessRules = CType(JF_Tools.CloneObject(value), UserAccessRules)
+        Dim rulesCopy As UserAccessRules = CType(JF_Tools.CloneObject(value), UserAccessRules)
 
         Dim collEditor As New JFCollectionEditor.JFCollectionEditorForm
 
-        collEditor.JFCollectionEditorInitialize(Of UserAccessRule)(valuecurr.Rules,
+        collEditor.JFCollectionEditorInitialize(Of UserAccessRule)(rulesCopy.Rules,
                                                                          ".xml", Nothing, "", True, True, False)
 
         Dim newValueList As Object
@@ -163,16 +159,16 @@ Public Class UserAccessRulesEditor
         ' instance.
         If collEditor.ShowDialog() = DialogResult.OK Then
             newValueList = collEditor.ValueGet
-            valuest.Rules.AddRange(newValueList)
+            result.Rules.AddRange(newValueList)
         Else
             ' On cancel the original instance goes back, so the grid sees no change.
-            valuest = value
+            result = value
         End If
 
         collEditor.Dispose()
 
-        ' The base UITypeEditor.EditValue returns the value it is given, here valuest.
-        Return MyBase.EditValue(context, provider, valuest)
+        ' The base UITypeEditor.EditValue returns the value it is given, here result.
+        Return MyBase.EditValue(context, provider, result)
 
     End Function
 
