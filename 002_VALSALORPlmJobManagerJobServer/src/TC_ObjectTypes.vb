@@ -59,12 +59,12 @@ Public Class DatsetObjectTyp : Implements IDatsetObjectTyp
         NamePrint = NamePrint_p
     End Sub
 
-    Sub New(Name_p As String, NameForSelectInGui_p As String, ObjectTypeNameForSQLSelect_ As String)
+    Sub New(Name_p As String, NameForSelectInGui_p As String, ObjectTypeNameForSQLSelect_p As String)
         Name = Name_p
         NameForSelectInGui = NameForSelectInGui_p
         ' Without an explicit print name, NamePrint equals NameForSelectInGui.
         NamePrint = NameForSelectInGui_p
-        ObjectTypeNameForSQLSelect = ObjectTypeNameForSQLSelect_
+        ObjectTypeNameForSQLSelect = ObjectTypeNameForSQLSelect_p
     End Sub
 
     Public Overrides Function ToString() As String

@@ -10,7 +10,7 @@ Class testxxx
         ' same one.
         ll.Serialize("file.xml")
         Dim ll2 As DsList_cls = DsList_cls.Deserialize("file.xml")
-        Dim x As Integer = 0
+        Dim x As Integer
         x = ll2.Count
         x = ll.Count
     End Sub
