@@ -79,11 +79,11 @@ Public Class JobControlActivStatus_cls
         ' Entries are split on ";" with empty ones dropped, so an empty Name matches nothing.
         ' Example: Name "plmhost-01;jf-*" matches "VALSALOR-Node3" through Like. As JobGroup, "Grp"
         ' also matches "MainGrp" through EndsWith. text_p must not be Nothing.
-        For Each str As String In Name.Split({";"}, StringSplitOptions.RemoveEmptyEntries)
-            If text_p.ToLower Like str.ToLower Then Return True
+        For Each namePattern As String In Name.Split({";"}, StringSplitOptions.RemoveEmptyEntries)
+            If text_p.ToLower Like namePattern.ToLower Then Return True
 
             ' in case of type JobGroup also check the endsWidth
-            If Type = JobControlActivStatusTypeEnum.JobGroup And text_p.ToLower.EndsWith(str.ToLower) Then Return True
+            If Type = JobControlActivStatusTypeEnum.JobGroup And text_p.ToLower.EndsWith(namePattern.ToLower) Then Return True
         Next
 
         ' Reached when no entry matched, including when Name holds no entries.

@@ -124,8 +124,7 @@ Public Class JobControlRule_cls
             ' under Option Compare Text. ProcessGroup is therefore a cached result: if the
             ' settings' groups change while the column name stays the same, ProcessGroup is
             ' not refreshed.
-            If JobControl_ProcStateCol_value = ProcStateCol_lp Then
-            Else
+            If JobControl_ProcStateCol_value <> ProcStateCol_lp Then
                 ProcessGroup_lp = ProcessGroupSettings_Obj.ProcessGroup_FindByProcStateCol(JobControl_ProcStateCol_value)
             End If
             ProcStateCol_lp = JobControl_ProcStateCol_value
