@@ -38,17 +38,13 @@ Imports System.ComponentModel
   ''' </summary>
   Public Function GetActiveVolMapObjByVolumeID(VolumeID_p As String) As VolMap_cls
 
-    Dim Result_ = Me.FirstOrDefault(Function(x) x.VolumeID.ToLower = VolumeID_p.ToLower AndAlso x.Active)
-
-    Return Result_
+    Return Me.FirstOrDefault(Function(x) x.VolumeID.ToLower = VolumeID_p.ToLower AndAlso x.Active)
   End Function
 
 
   Public Function GetActivRules() As List(Of VolMap_cls)
 
-    Dim Result_ = Me.Where(Function(rule) rule.Active).ToList
-
-    Return Result_
+    Return Me.Where(Function(rule) rule.Active).ToList
 
   End Function
 
@@ -152,8 +148,7 @@ Public Class VolMap_cls
       sVolPath = String.Format("[VolPath:{0}]", Me.VolumePath)
     End If
 
-    Dim sResult_String = String.Format("{0} - {1}{2}", Me.VolumeID, sActivStr, sVolPath)
-    Return sResult_String
+    Return String.Format("{0} - {1}{2}", Me.VolumeID, sActivStr, sVolPath)
   End Function
 
 End Class

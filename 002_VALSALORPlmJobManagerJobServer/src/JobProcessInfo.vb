@@ -61,9 +61,7 @@ Public Class JobProcessInfo
     Public Shared Function LoadFromFile(JobFolder As DirectoryInfo) As JobProcessInfo
 
         ' The file name is always JobProcessInfo_NE directly inside the job folder.
-        Dim JobXmlProgressFile_DPNE = XmlDPNE_Get(JobFolder)
-
-        Return LoadFromFile(JobXmlProgressFile_DPNE)
+        Return LoadFromFile(XmlDPNE_Get(JobFolder))
 
     End Function
 
@@ -200,11 +198,8 @@ Public Class JobProcessInfo
     Private Shared Function XmlDPNE_Get(ByVal JobFolder As System.IO.DirectoryInfo) As String
 
         ' define the file
-        Dim JobProgressXmlFile_DPNE As String
         ' JobFolder must not be Nothing.
-        JobProgressXmlFile_DPNE = Path.Combine(JobFolder.FullName, JobProcessInfo_NE)
-
-        Return JobProgressXmlFile_DPNE
+        Return Path.Combine(JobFolder.FullName, JobProcessInfo_NE)
 
     End Function
 

@@ -201,8 +201,7 @@ Public Class MailServerConfig_cls
     Public Overrides Function ToString() As String
       ' A Port of 0 is printed as nothing after the colon. For example, "Server [mail:], User
       ' [u], SSL [False]" with port 0, or "Server [mail:25], ..." with port 25.
-      Dim myString = $"Server [{Server}:{If(Port <> 0, Port.ToString, "")}], User [{[User]}], SSL [{EnableSSL.ToString}]"
-      Return myString
+      Return $"Server [{Server}:{If(Port <> 0, Port.ToString, "")}], User [{[User]}], SSL [{EnableSSL.ToString}]"
     End Function
   End Class
 
