@@ -26,14 +26,12 @@ Public Class NxBOMLine_cls
         Dim match = Regex.Match(partLine_p, "^(?<nesting>\s*)(?<name>.+)\s+x\s+(?<count>\d+)$")
         If Not match.Success Then Return Nothing
 
-        Dim bomPart = New NxBOMLine_cls(
+        Return New NxBOMLine_cls(
                 LineNumber:=partLineNumber_p,
                 Name:=match.Groups("name").Value,
                 Count:=Integer.Parse(match.Groups("count").Value),
-                NestingLevel:=Integer.Parse(match.Groups("nesting").Value.Length)
+                NestingLevel:=match.Groups("nesting").Value.Length
             )
-
-        Return bomPart
     End Function
 
     Public Overrides Function ToString() As String

@@ -22,13 +22,12 @@ Public Class NxBOMReader_cls
                    .ListOfString_LinesWithOutEmptyOrCommentOut_TextLines _
                    .Select(Function(line, lineIndex) NxBOMLine_cls.ParseFrom(line, lineIndex + 1)) _
                    .Where(Function(part) part IsNot Nothing) _
-                   .Select(Function(part) part) _
                    .ToList()
-        Dim o_NxBOM_cls = New NxBOM_cls()
+        Dim NxBOM_Obj = New NxBOM_cls()
         ' Root level -1 is below every parsed level, so the top call runs to the end of the
         ' list.
-        o_NxBOM_cls.Tree = GetChildNodes(Nothing, 1)
-        Return o_NxBOM_cls
+        NxBOM_Obj.Tree = GetChildNodes(Nothing, 1)
+        Return NxBOM_Obj
     End Function
 
     ''' <summary>

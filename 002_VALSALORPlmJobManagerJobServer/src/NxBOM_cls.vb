@@ -257,7 +257,7 @@ Public Class NxBOM_Analyse
     Public Function NxBOMStructureAnalyze(Part_DPNE_p As String, ByRef NXBOM_Struc_fp As VALSALOR.Tools.JF_ToolsFile.JF_FileProcessing_cls, AlternativeRootPathForNxBOMFiles As String, Optional AP_StrucFileWrite As Boolean = False) As NxBOM_cls
         Dim ResultCls As NxBOM_cls = Nothing
         Dim NxBOMCacheFile_FNE As String = ""
-        Dim NxBOMReader_cls As NxBOMReader_cls
+        Dim BOMReader As NxBOMReader_cls
 
         If Not String.IsNullOrEmpty(AlternativeRootPathForNxBOMFiles) Then
             Dim partName As String = VALSALOR.Tools.JF_ToolsFile.ParsePath_NE(Part_DPNE_p)
@@ -266,8 +266,8 @@ Public Class NxBOM_Analyse
         End If
 
         If NXBOM_Struc_fp.ListOfString.Count > 0 Then
-            NxBOMReader_cls = New NxBOMReader_cls(NXBOM_Struc_fp)
-            ResultCls = NxBOMReader_cls.ReadBOM()
+            BOMReader = New NxBOMReader_cls(NXBOM_Struc_fp)
+            ResultCls = BOMReader.ReadBOM()
             If ResultCls.LevelsN > 0 Then
                 NxBOMCacheFile_FNE = VALSALOR.Tools.JF_ToolsFile.ParsePath_NExtendAtEnd(Part_DPNE_p, "_APStrc")
             Else
@@ -363,8 +363,8 @@ Public Class NxBOMNode_cls
         Get
             If treeSubNodes_lp Is Nothing Then
                 'find all children and all their children recursively
-                Dim submaybe As IEnumerable(Of NxBOMNode_cls) = ChildNodes.SelectMany(Function(node) node.AllSubNodesFlat)
-                treeSubNodes_lp = (From BOMNoteSub In ChildNodes.Concat(submaybe) Order By BOMNoteSub.Part.LineNumber).ToList
+                Dim deeperSubNodes As IEnumerable(Of NxBOMNode_cls) = ChildNodes.SelectMany(Function(node) node.AllSubNodesFlat)
+                treeSubNodes_lp = (From BOMNoteSub In ChildNodes.Concat(deeperSubNodes) Order By BOMNoteSub.Part.LineNumber).ToList
             End If
             Return treeSubNodes_lp
         End Get
@@ -379,8 +379,7 @@ Public Class NxBOMNode_cls
             Dim UnpackedTree As List(Of NxBOMNode_cls) = AllSubNodesFlat.ToList
             'get max of level from all subnodes
             If UnpackedTree.Any Then
-                Dim subNodes_lp As ICollection(Of NxBOMNode_cls) = AllSubNodesFlat
-                LevelsN = subNodes_lp.Max(Function(node) node.Part.NestingLevel) - Part.NestingLevel
+                LevelsN = AllSubNodesFlat.Max(Function(node) node.Part.NestingLevel) - Part.NestingLevel
             Else
                 Return 0
             End If
@@ -412,8 +411,8 @@ Public Class NxBOMNode_cls
         Get
             If UniquePartList_lp Is Nothing Then
                 ' Names distinct across all levels, cached after the first access.
-                UniquePartList_lp = (From BOMSubNotes_p In AllSubNodesFlat _
-                            Select BOMSubNotes_p.Part.Name).Distinct.ToList
+                UniquePartList_lp = (From BOMSubNode In AllSubNodesFlat _
+                            Select BOMSubNode.Part.Name).Distinct.ToList
             End If
             Return UniquePartList_lp
         End Get
