@@ -44,20 +44,20 @@ Public Class NxNativeRenamePrt_cls
         Dim rg_afterRename = New Regex("_af$", RegexOptions.IgnoreCase Or RegexOptions.CultureInvariant)
         Dim prtAfterRename_coll = allfiles_coll.Where(Function(prtFile) prtFile.EndsWith("_asm.prt", StringComparison.InvariantCultureIgnoreCase) OrElse rg_afterRename.IsMatch(prtFile))
         ' Top directory only, unlike the recursive enumeration above.
-        Dim arrFilesN As String() = IO.Directory.GetFiles(Path_DP_p, "*_asm.prt")
-        For Each prtFLLL As String In arrFilesN
-            filePrt_fp.ListOfString_AddString("create structure for:" & prtFLLL)
+        Dim asmPrtFiles As String() = IO.Directory.GetFiles(Path_DP_p, "*_asm.prt")
+        For Each asmPrtFile As String In asmPrtFiles
+            filePrt_fp.ListOfString_AddString("create structure for:" & asmPrtFile)
 
-            NxBOM_Analyse.RunShared(prtFLLL, "", "", False, True)
+            NxBOM_Analyse.RunShared(asmPrtFile, "", "", False, True)
 
         Next
 
 
         ' Each assembly needs a "<name>_APStrc.txt" beside it. A missing or short-line file
         ' throws outside any Try and stops the run.
-        For Each asmPrtFll As String In arrFilesN
-            Dim STRU_N As String = ParsePath_N(asmPrtFll) & "_APStrc.txt"
-            Dim STRU_DPNE As String = IO.Path.Combine(ParsePath_DP(asmPrtFll), STRU_N)
+        For Each asmPrtFile As String In asmPrtFiles
+            Dim STRU_N As String = ParsePath_N(asmPrtFile) & "_APStrc.txt"
+            Dim STRU_DPNE As String = IO.Path.Combine(ParsePath_DP(asmPrtFile), STRU_N)
             Dim FileReader_fp = New JF_FileProcessing_cls(STRU_DPNE)
             FileReader_fp.FileReadAllText()
             filePrt_fp.ListOfString_AddString(String.Format("struct_DPNE= {0}", STRU_DPNE))
@@ -69,20 +69,19 @@ Public Class NxNativeRenamePrt_cls
                 If line.ToLower.Contains("_asm.prt") Then
                     Dim arrOfLine = line.Split()
                     Dim lineFullnameWithoutExtension As String = String.Join(" ", arrOfLine, 0, arrOfLine.Length - 2).Trim()
-                    Dim fpLine As String = asmPrtFll
-                    filePrt_fp.ListOfString_AddString(String.Format("füge der datei {0} folgende line: {1}", fpLine, lineFullnameWithoutExtension))
+                    filePrt_fp.ListOfString_AddString(String.Format("füge der datei {0} folgende line: {1}", asmPrtFile, lineFullnameWithoutExtension))
                     AllPrts_coll.Add(lineFullnameWithoutExtension)
                 End If
             Next
-            Dim STRU_DP_N As String = Parse_N_StrRemoveFromEnd(asmPrtFll, "_asm")
-            Dim STRU_DP_DPNE As String = IO.Path.Combine(ParsePath_DP(asmPrtFll), STRU_DP_N)
-            Dim retrunRename As JF_Return_cls = ReturnV
+            Dim STRU_DP_N As String = Parse_N_StrRemoveFromEnd(asmPrtFile, "_asm")
+            Dim STRU_DP_DPNE As String = IO.Path.Combine(ParsePath_DP(asmPrtFile), STRU_DP_N)
+            Dim renameResult As JF_Return_cls = ReturnV
             Dim FileName As String
             Dim arguments As String
             FileName = ProgExec
             ' The tool writes to the same folder, under Parse_N_StrRemoveFromEnd(path,
             ' "_asm").
-            arguments = String.Format("""{0}"" -o ""{1}""", asmPrtFll, STRU_DP_DPNE)
+            arguments = String.Format("""{0}"" -o ""{1}""", asmPrtFile, STRU_DP_DPNE)
             filePrt_fp.ListOfString_AddString(String.Format("arg: {0}", arguments))
             Dim pinfo As New ProcessStartInfo(FileName, arguments)
             pinfo.UseShellExecute = False
@@ -98,18 +97,18 @@ Public Class NxNativeRenamePrt_cls
                     p.WaitForExit()
                     Dim exitCode As Int32 = p.ExitCode
                     If exitCode <> 0 Then
-                        retrunRename.ErrMsg = String.Format("ExitCode:{0}.", p.ExitCode)
+                        renameResult.ErrMsg = String.Format("ExitCode:{0}.", p.ExitCode)
                     End If
                     ' The entry is added whatever the exit code.
-                    AllRenamedParts.Add(asmPrtFll, AllPrts_coll)
+                    AllRenamedParts.Add(asmPrtFile, AllPrts_coll)
                     ' The original is deleted only when the renamed output exists.
                     If IO.File.Exists(STRU_DP_DPNE) Then
-                        IO.File.Delete(asmPrtFll)
+                        IO.File.Delete(asmPrtFile)
                     End If
-                    filePrt_fp.ListOfString_AddString(asmPrtFll & " wurde umbenannt")
+                    filePrt_fp.ListOfString_AddString(asmPrtFile & " wurde umbenannt")
                 End Using
             Catch ex As Exception
-                retrunRename.Ex = ex
+                renameResult.Ex = ex
             End Try
         Next
 
@@ -123,9 +122,9 @@ Public Class NxNativeRenamePrt_cls
                 If renamedPart <> renamedPart2RenFrom Then
                     Dim STRU_DP_N2 As String = Parse_N_StrRemoveFromEnd(renamedPart2RenFrom, "_asm")
                     Dim STRU_DP_DPNE2 As String = IO.Path.Combine(ParsePath_DP(renamedPart2RenFrom), STRU_DP_N2)
-                    For Each renameFiles As String In AllRenamedParts(renamedPart2RenFrom)
-                        If renameFiles = renamedPart Then
-                            Dim retrunRename2 As JF_Return_cls = ReturnV
+                    For Each containedPartName As String In AllRenamedParts(renamedPart2RenFrom)
+                        If containedPartName = renamedPart Then
+                            Dim changeNameResult As JF_Return_cls = ReturnV
                             Dim FileName As String
                             Dim arguments As String
                             FileName = ProgExec
@@ -147,13 +146,13 @@ Public Class NxNativeRenamePrt_cls
                                     p.WaitForExit()
                                     Dim exitCode As Int32 = p.ExitCode
                                     If exitCode <> 0 Then
-                                        retrunRename2.ErrMsg = String.Format("ExitCode:{0}.", p.ExitCode)
+                                        changeNameResult.ErrMsg = String.Format("ExitCode:{0}.", p.ExitCode)
                                     End If
                                     filePrt_fp.ListOfString_AddString(String.Format("key1New: {0} changename: {1} to {2} ResCode: {3}", ParsePath_N(STRU_DP_DPNE2),
                                                                                     ParsePath_N(renamedPart), ParsePath_N(STRU_DP_DPNE), p.ExitCode))
                                 End Using
                             Catch ex As Exception
-                                retrunRename2.Ex = ex
+                                changeNameResult.Ex = ex
                             End Try
                         End If
                     Next
