@@ -286,13 +286,13 @@ Public Class ObjectCliName_cls
         If IrNameRev.Split(SplitChar).Length > 2 Then
             If IrNameRev.Contains(SplitCharEsc) Then SplitCharEsc = "#"c
             Dim chararray = IrNameRev.ToCharArray
-            Dim New_p As Boolean = False
+            Dim SeparatorReplaced As Boolean = False
             IrNameRev = ""
-            ' Scanning runs from the end, and New_p stops the replacement after the first hit.
+            ' Scanning runs from the end, and SeparatorReplaced stops the replacement after the first hit.
             For i = chararray.Length - 1 To 0 Step -1
-                If chararray(i) = SplitChar And Not New_p Then
+                If chararray(i) = SplitChar And Not SeparatorReplaced Then
                     IrNameRev = SplitCharEsc & IrNameRev
-                    New_p = True
+                    SeparatorReplaced = True
                 Else
                     IrNameRev = chararray(i) & IrNameRev
                 End If

@@ -32,13 +32,13 @@ Public Class JobServerActivControl_InactivIfFileExistsEditor
         _editorService = CType(provider.GetService(GetType(IWindowsFormsEditorService)), IWindowsFormsEditorService)
 
         ' context.Instance must be a JobServerActivControl_cls, otherwise CType throws.
-        Dim SaveNowMaintenanceEvent_Obj As JobServerActivControl_cls = CType(context.Instance, JobServerActivControl_cls)
+        Dim JobServerActivControl_Obj As JobServerActivControl_cls = CType(context.Instance, JobServerActivControl_cls)
 
         If value IsNot Nothing AndAlso Not String.IsNullOrEmpty(CType(value, String)) Then
 
             ' Uses the instance's evaluated path, with placeholders replaced, rather than the raw
             ' value passed in.
-            Dim InativFileFn As String = SaveNowMaintenanceEvent_Obj.InactivIfFileExists_File_DPNE_Evaluated
+            Dim InativFileFn As String = JobServerActivControl_Obj.InactivIfFileExists_File_DPNE_Evaluated
 
             ' The prompt appears only when the file is missing.
             If Not File.Exists(InativFileFn) AndAlso

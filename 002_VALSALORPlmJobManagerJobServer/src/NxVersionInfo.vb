@@ -76,11 +76,11 @@ Public Class NXVersionInfo_cls
         Get
             ' A Static local in an instance member is kept per object. When AllDetails no
             ' longer contains the version, the last found value is returned.
-            Static retun_lp As String = ""
+            Static FullVersionDetail_lp As String = ""
             If Me.UGII_FULL_VERSION_AllDetails.Contains(UGII_FULL_VERSION_NoV) Then
-                retun_lp = Tools.JF_ToolsString.StringFindNextWordBetweenWord(Me.UGII_FULL_VERSION_AllDetails, Me.UGII_FULL_VERSION_NoV, ".", 1, 0, "").Trim
+                FullVersionDetail_lp = Tools.JF_ToolsString.StringFindNextWordBetweenWord(Me.UGII_FULL_VERSION_AllDetails, Me.UGII_FULL_VERSION_NoV, ".", 1, 0, "").Trim
             End If
-            Return retun_lp
+            Return FullVersionDetail_lp
         End Get
     End Property
 
