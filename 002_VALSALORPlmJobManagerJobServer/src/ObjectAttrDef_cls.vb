@@ -123,9 +123,8 @@ Public Class ObjectAttrDefConverter
     ' Only string output from an ObjectAttrDef_cls is handled here. Everything else goes to the
     ' base converter.
     If destinationType Is GetType(String) AndAlso TypeOf value Is ObjectAttrDef_cls Then
-      Dim ap1 As ObjectAttrDef_cls = CType(value, ObjectAttrDef_cls)
-      Dim [out] As New System.Text.StringBuilder()
-      Return ap1.ToString
+      Dim attrDef As ObjectAttrDef_cls = CType(value, ObjectAttrDef_cls)
+      Return attrDef.ToString
     End If
     Return MyBase.ConvertTo(context, culture, value, destinationType)
   End Function

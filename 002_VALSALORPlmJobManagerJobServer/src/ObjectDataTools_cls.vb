@@ -28,7 +28,7 @@ Public Class ObjectDataTools_cls
                                                                    Optional AddSuffixToItemID As String = Nothing,
                                                                    Optional CharsNotToReplaceInFileName As Char() = Nothing,
                                                                    Optional MFKId_CLIName As Boolean = False) As String
-        Dim Return_JobMgrDataOrg_ObjectDataRootDP As String = ""
+        Dim Return_JobMgrDataOrg_ObjectDataRootDP As String
         Dim BaseNameItem_s As String
 
         Return_JobMgrDataOrg_ObjectDataRootDP = JobMgrDataOrg_ObjectData_GetSiteRootDir_DP(JobMgrDataRoot_DP_p, ObjectData_p, JobMgrDataOrg_RootPP1_N_p)
@@ -37,24 +37,24 @@ Public Class ObjectDataTools_cls
             Return_JobMgrDataOrg_ObjectDataRootDP = IO.Path.Combine(Return_JobMgrDataOrg_ObjectDataRootDP, ObjectData_p.ObjectFs_Vol)
             Return_JobMgrDataOrg_ObjectDataRootDP = IO.Path.Combine(Return_JobMgrDataOrg_ObjectDataRootDP, JF_ToolsFile.ParsePath_N(ObjectData_p.ObjectFs_NE))
         Else
-            Dim itemIdpuid As String
+            Dim itemId As String
             If MFKId_CLIName Then
                 ' Takes the part of ir_ObjectId before the first "/", or the whole ID if there is
                 ' none.
-                itemIdpuid = ObjectData_p.ObjectIr.ir_ObjectId.Split("/"c)(0)
+                itemId = ObjectData_p.ObjectIr.ir_ObjectId.Split("/"c)(0)
             Else
-                itemIdpuid = ObjectData_p.ObjectCliNameParse_Obj.Item
+                itemId = ObjectData_p.ObjectCliNameParse_Obj.Item
             End If
 
             ' Pads with underscores, then cuts to exactly the given length: "AB12" with length 6
             ' gives "AB12__", and "ABCDEFGH" with length 3 gives "ABC". A negative length throws.
-            BaseNameItem_s = JF_ToolsFile.FileNameRemoveForbiddenChars((itemIdpuid & StrDup(JobMgrDataOrg_BaseNameItem_Lenth_p, "_"c)).Substring(0, JobMgrDataOrg_BaseNameItem_Lenth_p), "_", Nothing)
+            BaseNameItem_s = JF_ToolsFile.FileNameRemoveForbiddenChars((itemId & StrDup(JobMgrDataOrg_BaseNameItem_Lenth_p, "_"c)).Substring(0, JobMgrDataOrg_BaseNameItem_Lenth_p), "_", Nothing)
             Return_JobMgrDataOrg_ObjectDataRootDP = IO.Path.Combine(Return_JobMgrDataOrg_ObjectDataRootDP, BaseNameItem_s)
 
             If AddSuffixToItemID IsNot Nothing Then
-                Return_JobMgrDataOrg_ObjectDataRootDP = IO.Path.Combine(Return_JobMgrDataOrg_ObjectDataRootDP, JF_ToolsFile.FileNameRemoveForbiddenChars(itemIdpuid & "_" & AddSuffixToItemID, "_", CharsNotToReplaceInFileName))
+                Return_JobMgrDataOrg_ObjectDataRootDP = IO.Path.Combine(Return_JobMgrDataOrg_ObjectDataRootDP, JF_ToolsFile.FileNameRemoveForbiddenChars(itemId & "_" & AddSuffixToItemID, "_", CharsNotToReplaceInFileName))
             Else
-                Return_JobMgrDataOrg_ObjectDataRootDP = IO.Path.Combine(Return_JobMgrDataOrg_ObjectDataRootDP, JF_ToolsFile.FileNameRemoveForbiddenChars(itemIdpuid, "_", CharsNotToReplaceInFileName))
+                Return_JobMgrDataOrg_ObjectDataRootDP = IO.Path.Combine(Return_JobMgrDataOrg_ObjectDataRootDP, JF_ToolsFile.FileNameRemoveForbiddenChars(itemId, "_", CharsNotToReplaceInFileName))
             End If
 
             ' The revision always comes from ObjectCliNameParse_Obj, even when the item ID was
