@@ -210,18 +210,18 @@ Public Class OpenFileRulesEditor
         Dim Result = New OpenFileRules
         Dim CurrentValue = CType(JF_Tools.CloneObject(value), OpenFileRules)
 
-        Dim TempValue As New JFCollectionEditor.JFCollectionEditorForm
-        TempValue.JFCollectionEditorInitialize(Of OpenFileRule)(CurrentValue.Rules, ".xml", Nothing, "", True, True, False)
-        TempValue.Text = "Setup - Open File Rules"
+        Dim EditorForm As New JFCollectionEditor.JFCollectionEditorForm
+        EditorForm.JFCollectionEditorInitialize(Of OpenFileRule)(CurrentValue.Rules, ".xml", Nothing, "", True, True, False)
+        EditorForm.Text = "Setup - Open File Rules"
 
-        If TempValue.ShowDialog() = DialogResult.OK Then
-            Dim NewValue = TempValue.ValueGet()
+        If EditorForm.ShowDialog() = DialogResult.OK Then
+            Dim NewValue = EditorForm.ValueGet()
             Result.Rules.AddRange(NewValue)
         Else
             Result = value
         End If
         ' Disposed only after the edited list has been read out.
-        TempValue.Dispose()
+        EditorForm.Dispose()
         Return MyBase.EditValue(context, provider, Result)
     End Function
 

@@ -180,16 +180,16 @@ Public Class JobMgrActivStatusSelector
 		' List of all rules from database (needs to be selected from database)
 		For Each rule As JobMgrActivStatusRule_cls In JobMgrActivStatusRulesGetFromDB.Invoke
 			' restore state: item is selected or not?
-			Dim ch = False
+			Dim isChecked = False
 
 			' check if present rule is in selction list
 			If jobMgrActivStatusRulesCurrent_tblIds.Contains(rule.JobMgrTblId) Then
 				' Ids are matched with ordinal, case-sensitive string equality. A rule whose
 				' id is not in the list is shown unchecked.
-				ch = True
+				isChecked = True
 			End If
 			' insert present rule in listbox as item with availabel states
-			clb.Items.Add(rule, ch)
+			clb.Items.Add(rule, isChecked)
 		Next
 
 	End Sub

@@ -585,9 +585,9 @@ Namespace ObjectGrouping
                                            Let groupKey = objectGroup.Key
                                            Let numberMatch = System.Text.RegularExpressions.Regex.Match(groupKey, "^.*?(?<number>\d+)$")
                                            Where numberMatch.Success
-                                           Let numberObject = numberMatch.Groups("number").Value
-                                           Where numberObject.Length <= 8
-                                           Select Integer.Parse(numberObject)).ToList()
+                                           Let numberText = numberMatch.Groups("number").Value
+                                           Where numberText.Length <= 8
+                                           Select Integer.Parse(numberText)).ToList()
 
             ' Keys "Gr01", "Gr07" and "X3" give a maximum of 7, so the result is 8. An empty list
             ' or a list with no numbered keys gives 1.
@@ -732,12 +732,12 @@ Namespace ObjectGrouping
 
             ' Items is the list the BindingList wraps, and only a List(Of T) can be sorted in
             ' place. For any other list nothing happens and no event is raised.
-            Dim list_ = TryCast(Me.Items, List(Of BindableObjectGroup))
-            If list_ IsNot Nothing Then
+            Dim groupList = TryCast(Me.Items, List(Of BindableObjectGroup))
+            If groupList IsNot Nothing Then
                 ' Sorts as text, not by number, and ignores case. "Gr02" comes before "Gr10"
                 ' thanks to the zero padding, but "Gr100" sorts before "Gr11". List.Sort is not
                 ' stable, so groups with equal keys may change places.
-                list_.Sort(Function(g1, g2) String.Compare(g1.Key, g2.Key, StringComparison.InvariantCultureIgnoreCase))
+                groupList.Sort(Function(g1, g2) String.Compare(g1.Key, g2.Key, StringComparison.InvariantCultureIgnoreCase))
 
                 If Me.RaiseListChangedEvents Then
                     ' A single Reset tells bound controls to reread every row, since most
