@@ -30,9 +30,9 @@ Public Class ObjectTypeDefinitions_Editor_cls
             ActualCollectionValue = CType(TypeEditor.ValueGet(), List(Of TCDatsetObjectTyp))
 
             'Copy all Teamcenter Types to Mehat Type IF Active
-            For Each TCDatsetObjectTyp In ActualCollectionValue
-                If TCDatsetObjectTyp.isActive = True Then
-                    Dim MehatType = New DatsetObjectTyp(TCDatsetObjectTyp.Name, TCDatsetObjectTyp.NameForSelectInGui, TCDatsetObjectTyp.ObjectTypeNameForSQLSelect, TCDatsetObjectTyp.NamePrint)
+            For Each TCObjectTyp In ActualCollectionValue
+                If TCObjectTyp.isActive = True Then
+                    Dim MehatType = New DatsetObjectTyp(TCObjectTyp.Name, TCObjectTyp.NameForSelectInGui, TCObjectTyp.ObjectTypeNameForSQLSelect, TCObjectTyp.NamePrint)
 
                     ' Contains keeps Items free of entries equal to one already added. A freshly
                     ' built DatsetObjectTyp only matches if that type compares by value.
@@ -41,7 +41,7 @@ Public Class ObjectTypeDefinitions_Editor_cls
                     End If
                 End If
                 'And save every collectionvalue to the resultcollection
-                ResultCollection.TC_Objecttypes.Add(TCDatsetObjectTyp)
+                ResultCollection.TC_Objecttypes.Add(TCObjectTyp)
             Next
         Else
             'Return the unchanged original value
@@ -87,8 +87,8 @@ Public Class SAPObjectTypeDefinitions_Editor_cls
             '-- Save new settings back into corect format ---
             ActualCollectionValue = CType(TypeEditor.ValueGet(), List(Of DatsetObjectTyp))
 
-            For Each TCDatsetObjectTyp In ActualCollectionValue
-                ResultCollection.Items.Add(TCDatsetObjectTyp)
+            For Each ObjectTyp In ActualCollectionValue
+                ResultCollection.Items.Add(ObjectTyp)
 
             Next
         Else

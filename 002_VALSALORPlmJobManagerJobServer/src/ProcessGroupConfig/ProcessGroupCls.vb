@@ -444,13 +444,13 @@ Public Class ProcessGroupConverter
     Public Overrides Function ConvertTo(context As ITypeDescriptorContext, culture As Globalization.CultureInfo, value As Object, destinationType As Type) As Object
         If (destinationType Is GetType(System.String) AndAlso TypeOf value Is ProcessGroup) Then
 
-            Dim ProcessStateColumnDefinitionO = CType(value, ProcessGroup)
+            Dim ProcessGroupO = CType(value, ProcessGroup)
             Dim SB As New StringBuilder
-            SB.Append(ProcessStateColumnDefinitionO.Name)
+            SB.Append(ProcessGroupO.Name)
             SB.Append(" (")
             ' IIf returns Object, hence the ToString.
-            SB.Append(IIf(ProcessStateColumnDefinitionO.Active, "active", "inactive").ToString)
-            If ProcessStateColumnDefinitionO.AvailableInJobPlaner Then
+            SB.Append(IIf(ProcessGroupO.Active, "active", "inactive").ToString)
+            If ProcessGroupO.AvailableInJobPlaner Then
                 SB.Append(", JobPlaner")
             End If
             SB.Append(")")

@@ -124,10 +124,10 @@ Namespace ProcessGroupConfig
         ''' "n" passes while "A" and "P" fail.
         ''' </summary>
         Public Function CheckIfStatusIsAllowed(ByVal ProcessStatusCheck As String) As Boolean
-            For Each AllowStatus As String In JobPlanerObjectStateChangeAllowIfStatusIsNOTLike.Trim.Split(";,".ToCharArray)
+            For Each NotAllowStatus As String In JobPlanerObjectStateChangeAllowIfStatusIsNOTLike.Trim.Split(";,".ToCharArray)
                 ' Empty entries, as from "A;;B" or a trailing ';', never exclude anything, and an
                 ' empty status is never excluded.
-                If (ProcessStatusCheck Like AllowStatus) And (AllowStatus <> "" And ProcessStatusCheck <> "") Then Return False
+                If (ProcessStatusCheck Like NotAllowStatus) And (NotAllowStatus <> "" And ProcessStatusCheck <> "") Then Return False
             Next
 
             For Each AllowStatus As String In JobPlanerObjectStateChangeAllowIfStatusIsLike.Trim.Split(";,".ToCharArray)

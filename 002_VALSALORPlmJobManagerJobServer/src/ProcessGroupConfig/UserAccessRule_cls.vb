@@ -150,22 +150,22 @@ Namespace ProcessGroupConfig
             ''' outside the five cases leaves the result False.
             ''' </summary>
             Public Function EvalBoolean() As Boolean
-                Dim b As Boolean = False
+                Dim result As Boolean = False
                 Select Case Operater
                     Case "="
-                        b = (VarNameHasValue.ToUpper = VarValue.ToUpper)
+                        result = (VarNameHasValue.ToUpper = VarValue.ToUpper)
                     Case "<"
                         ' The fallbacks differ: 0 for the variable and 1 for the target. If
                         ' neither side is a number, "<" is True and ">" is False.
-                        b = (JF_Tools.CTypeTryDefault(Of Long)(VarNameHasValue.ToUpper, 0) < JF_Tools.CTypeTryDefault(Of Long)(VarValue.ToUpper, 1))
+                        result = (JF_Tools.CTypeTryDefault(Of Long)(VarNameHasValue.ToUpper, 0) < JF_Tools.CTypeTryDefault(Of Long)(VarValue.ToUpper, 1))
                     Case ">"
-                        b = (JF_Tools.CTypeTryDefault(Of Long)(VarNameHasValue.ToUpper, 0) > JF_Tools.CTypeTryDefault(Of Long)(VarValue.ToUpper, 1))
+                        result = (JF_Tools.CTypeTryDefault(Of Long)(VarNameHasValue.ToUpper, 0) > JF_Tools.CTypeTryDefault(Of Long)(VarValue.ToUpper, 1))
                     Case "<>"
-                        b = (VarNameHasValue.ToUpper <> VarValue.ToUpper)
+                        result = (VarNameHasValue.ToUpper <> VarValue.ToUpper)
                     Case "like"
-                        b = VarNameHasValue.ToUpper Like VarValue.ToUpper
+                        result = VarNameHasValue.ToUpper Like VarValue.ToUpper
                 End Select
-                Return b
+                Return result
             End Function
 
 
