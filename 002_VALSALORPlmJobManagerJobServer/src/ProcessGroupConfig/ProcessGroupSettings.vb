@@ -192,9 +192,7 @@ Public Class ProcessGroupSettings
         Get
             ' Returns Nothing if no group carries this column. After a swap, this property returns
             ' whichever group now holds ProcStateCol01.
-            Dim result As ProcessGroupConfig.ProcessGroup
-            result = Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol01")
-            Return result
+            Return Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol01")
         End Get
     End Property
 
@@ -204,9 +202,7 @@ Public Class ProcessGroupSettings
     PropertyOrder(2)>
     Public ReadOnly Property ProcessGroup02 As ProcessGroupConfig.ProcessGroup
         Get
-            Dim result As ProcessGroupConfig.ProcessGroup
-            result = Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol02")
-            Return result
+            Return Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol02")
         End Get
     End Property
 
@@ -216,9 +212,7 @@ Public Class ProcessGroupSettings
     PropertyOrder(3)>
     Public ReadOnly Property ProcessGroup03 As ProcessGroupConfig.ProcessGroup
         Get
-            Dim result As ProcessGroupConfig.ProcessGroup
-            result = Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol03")
-            Return result
+            Return Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol03")
         End Get
     End Property
 
@@ -228,9 +222,7 @@ Public Class ProcessGroupSettings
     PropertyOrder(4)>
     Public ReadOnly Property ProcessGroup04 As ProcessGroupConfig.ProcessGroup
         Get
-            Dim result As ProcessGroupConfig.ProcessGroup
-            result = Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol04")
-            Return result
+            Return Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol04")
         End Get
     End Property
 
@@ -240,9 +232,7 @@ Public Class ProcessGroupSettings
     PropertyOrder(5)>
     Public ReadOnly Property ProcessGroup05 As ProcessGroupConfig.ProcessGroup
         Get
-            Dim result As ProcessGroupConfig.ProcessGroup
-            result = Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol05")
-            Return result
+            Return Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol05")
         End Get
     End Property
 
@@ -252,9 +242,7 @@ Public Class ProcessGroupSettings
     PropertyOrder(6)>
     Public ReadOnly Property ProcessGroup06 As ProcessGroupConfig.ProcessGroup
         Get
-            Dim result As ProcessGroupConfig.ProcessGroup
-            result = Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol06")
-            Return result
+            Return Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol06")
         End Get
     End Property
 
@@ -264,9 +252,7 @@ Public Class ProcessGroupSettings
     PropertyOrder(7)>
     Public ReadOnly Property ProcessGroup07 As ProcessGroupConfig.ProcessGroup
         Get
-            Dim result As ProcessGroupConfig.ProcessGroup
-            result = Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol07")
-            Return result
+            Return Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol07")
         End Get
     End Property
 
@@ -276,9 +262,7 @@ Public Class ProcessGroupSettings
     PropertyOrder(8)>
     Public ReadOnly Property ProcessGroup08 As ProcessGroupConfig.ProcessGroup
         Get
-            Dim result As ProcessGroupConfig.ProcessGroup
-            result = Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol08")
-            Return result
+            Return Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol08")
         End Get
     End Property
 
@@ -288,9 +272,7 @@ Public Class ProcessGroupSettings
     PropertyOrder(9)>
     Public ReadOnly Property ProcessGroup09 As ProcessGroupConfig.ProcessGroup
         Get
-            Dim result As ProcessGroupConfig.ProcessGroup
-            result = Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol09")
-            Return result
+            Return Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol09")
         End Get
     End Property
 
@@ -300,9 +282,7 @@ Public Class ProcessGroupSettings
     PropertyOrder(10)>
     Public ReadOnly Property ProcessGroup10 As ProcessGroupConfig.ProcessGroup
         Get
-            Dim result As ProcessGroupConfig.ProcessGroup
-            result = Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol10")
-            Return result
+            Return Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol10")
         End Get
     End Property
 
@@ -312,9 +292,7 @@ Public Class ProcessGroupSettings
     PropertyOrder(11)>
     Public ReadOnly Property ProcessGroup11 As ProcessGroupConfig.ProcessGroup
         Get
-            Dim result As ProcessGroupConfig.ProcessGroup
-            result = Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol11")
-            Return result
+            Return Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol11")
         End Get
     End Property
 
@@ -324,9 +302,7 @@ Public Class ProcessGroupSettings
     PropertyOrder(12)>
     Public ReadOnly Property ProcessGroup12 As ProcessGroupConfig.ProcessGroup
         Get
-            Dim result As ProcessGroupConfig.ProcessGroup
-            result = Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol12")
-            Return result
+            Return Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol12")
         End Get
     End Property
 
@@ -336,9 +312,7 @@ Public Class ProcessGroupSettings
     PropertyOrder(13)>
     Public ReadOnly Property ProcessGroup13 As ProcessGroupConfig.ProcessGroup
         Get
-            Dim result As ProcessGroupConfig.ProcessGroup
-            result = Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol13")
-            Return result
+            Return Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol13")
         End Get
     End Property
 
@@ -348,9 +322,7 @@ Public Class ProcessGroupSettings
     PropertyOrder(14)>
     Public ReadOnly Property ProcessGroup14 As ProcessGroupConfig.ProcessGroup
         Get
-            Dim result As ProcessGroupConfig.ProcessGroup
-            result = Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol14")
-            Return result
+            Return Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol14")
         End Get
     End Property
 
@@ -360,9 +332,7 @@ Public Class ProcessGroupSettings
     PropertyOrder(15)>
     Public ReadOnly Property ProcessGroup15 As ProcessGroupConfig.ProcessGroup
         Get
-            Dim result As ProcessGroupConfig.ProcessGroup
-            result = Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol15")
-            Return result
+            Return Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol15")
         End Get
     End Property
 
@@ -372,9 +342,7 @@ Public Class ProcessGroupSettings
     PropertyOrder(16)>
     Public ReadOnly Property ProcessGroup16 As ProcessGroupConfig.ProcessGroup
         Get
-            Dim result As ProcessGroupConfig.ProcessGroup
-            result = Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol16")
-            Return result
+            Return Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol16")
         End Get
     End Property
 
@@ -384,9 +352,7 @@ Public Class ProcessGroupSettings
     PropertyOrder(17)>
     Public ReadOnly Property ProcessGroup17 As ProcessGroupConfig.ProcessGroup
         Get
-            Dim result As ProcessGroupConfig.ProcessGroup
-            result = Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol17")
-            Return result
+            Return Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol17")
         End Get
     End Property
 
@@ -396,9 +362,7 @@ Public Class ProcessGroupSettings
     PropertyOrder(18)>
     Public ReadOnly Property ProcessGroup18 As ProcessGroupConfig.ProcessGroup
         Get
-            Dim result As ProcessGroupConfig.ProcessGroup
-            result = Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol18")
-            Return result
+            Return Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol18")
         End Get
     End Property
 
@@ -408,9 +372,7 @@ Public Class ProcessGroupSettings
     PropertyOrder(19)>
     Public ReadOnly Property ProcessGroup19 As ProcessGroupConfig.ProcessGroup
         Get
-            Dim result As ProcessGroupConfig.ProcessGroup
-            result = Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol19")
-            Return result
+            Return Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol19")
         End Get
     End Property
 
@@ -420,9 +382,7 @@ Public Class ProcessGroupSettings
     PropertyOrder(20)>
     Public ReadOnly Property ProcessGroup20 As ProcessGroupConfig.ProcessGroup
         Get
-            Dim result As ProcessGroupConfig.ProcessGroup
-            result = Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol20")
-            Return result
+            Return Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateCol20")
         End Get
     End Property
 
@@ -435,11 +395,9 @@ Public Class ProcessGroupSettings
     PropertyOrder(1)>
     Public ReadOnly Property ProcessGroupMc As ProcessGroupConfig.ProcessGroup
         Get
-            Dim result As ProcessGroupConfig.ProcessGroup
             ' Looked up by its own column name, like the numbered groups, so it can also be
             ' swapped with them.
-            result = Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateColMc")
-            Return result
+            Return Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateColMc")
         End Get
     End Property
 
@@ -449,9 +407,7 @@ Public Class ProcessGroupSettings
     PropertyOrder(2)>
     Public ReadOnly Property ProcessGroupRf As ProcessGroupConfig.ProcessGroup
         Get
-            Dim result As ProcessGroupConfig.ProcessGroup
-            result = Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateColRf")
-            Return result
+            Return Me.ProcessGroups.Find(Function(pg) pg.ProcStateCol = "ProcStateColRf")
         End Get
     End Property
 
